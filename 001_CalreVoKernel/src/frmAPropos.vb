@@ -13,6 +13,50 @@ Public Class frmAPropos
     Private _Texte_Application As String = ""
     Private _Texte_Version As String = ""
 
+    Private _Texte_Copyright As String = ""
+    Private _DicUrl As New Dictionary(Of String, String)
+    Private _Logo As Image = Nothing
+    Private _IconPng As Bitmap = Nothing
+
+#End Region
+
+#Region "Propriétés"
+
+    Public Property Texte_Copyright() As String
+        Get
+            Return _Texte_Copyright
+        End Get
+        Set(ByVal value As String)
+            _Texte_Copyright = value
+        End Set
+    End Property
+
+    ' Nom affiché -> adresse du site, montrés en liens sous le copyright
+    Public ReadOnly Property DicUrl() As Dictionary(Of String, String)
+        Get
+            Return _DicUrl
+        End Get
+    End Property
+
+    Public Property Logo() As Image
+        Get
+            Return _Logo
+        End Get
+        Set(ByVal value As Image)
+            _Logo = value
+        End Set
+    End Property
+
+    ' Image donnant l'icône de la fenêtre
+    Public Property IconPng() As Bitmap
+        Get
+            Return _IconPng
+        End Get
+        Set(ByVal value As Bitmap)
+            _IconPng = value
+        End Set
+    End Property
+
 #End Region
 
 #Region "Méthodes d'objets"
@@ -74,7 +118,7 @@ Public Class frmAPropos
         ' The displayed version is the installed Version value followed by the assembly build
         ' number; for example, Version "5.2" and build 314 give "5.2.314". If Version is empty,
         ' the text starts with the dot.
-        _Texte_Version = _Texte_Version & "." & My.Application.Info.Version.Build.ToString()
+        _Texte_Version = _Texte_Version & "." & Global.My.Application.Info.Version.Build.ToString()
 
         ' The service pack is appended only when it is non-blank and not "0"; for example, SP "2"
         ' gives "5.2.314 SP 2".
@@ -115,6 +159,24 @@ Public Class frmAPropos
 
         'icone applicative
         If _oLicenceManager.Icon IsNot Nothing Then Me.Icon = _oLicenceManager.Icon
+        If _IconPng IsNot Nothing Then Me.Icon = System.Drawing.Icon.FromHandle(_IconPng.GetHicon())
+
+        ' copyright, liens vers les sites et logo donnés par l'application
+        lbl_Copyright.Text = "Copyright " & Chr(169) & " " & _Texte_Copyright
+        Dim l_Texte As String = ""
+        Dim l_Liens As New List(Of LinkLabel.Link)
+        For Each l_Url As KeyValuePair(Of String, String) In _DicUrl
+            If l_Texte.Length > 0 Then l_Texte = l_Texte & "  "
+            l_Texte = l_Texte & l_Url.Key & " : "
+            l_Liens.Add(New LinkLabel.Link(l_Texte.Length, l_Url.Value.Length, l_Url.Value))
+            l_Texte = l_Texte & l_Url.Value
+        Next
+        Link_Produit.Text = l_Texte
+        Link_Produit.Links.Clear()
+        For Each l_Lien As LinkLabel.Link In l_Liens
+            Link_Produit.Links.Add(l_Lien)
+        Next
+        If _Logo IsNot Nothing Then Pic_logo.Image = _Logo
 
         ' In evaluation mode the button reads "Continuer". This also runs again after
         ' configuration, so the label follows the current licence state.
@@ -152,7 +214,7 @@ Public Class frmAPropos
 
         ' After a licence change the dialog closes instead of refreshing. The restart message is
         ' skipped only when evaluation is active and the dialog was opened at application start.
-        If Not _oLicenceManager.VLS_Serveur AndAlso _oLicenceManager.LicenceModifiee Then
+        If Not _oLicenceManager.VLS_Client AndAlso _oLicenceManager.LicenceModifiee Then
             If Not _oLicenceManager.Eval.Activee OrElse Not _Demarrage_Application Then
                 l_titre = _oLocal.GetText(0, "_#0086", "Modification de licence")
                 l_msg = _oLocal.GetText(0, "_#0087", "L'application va se fermer pour pouvoir prendre en compte vos changements de licence!%/Veuillez ensuite relancer l'application.")

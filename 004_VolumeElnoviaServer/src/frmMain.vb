@@ -507,7 +507,7 @@ Public Class frmMain
         '--------------------
         ' Afficher le fenêtre
         '--------------------
-        Dim Frm As New CalreVo.Kernel.frmAProposDe(oLicence, False)
+        Dim Frm As New CalreVo.Kernel.frmAPropos(oLicence, False)
 
         With Frm
             .Texte_Copyright = "2009-" & Today.Year.ToString

@@ -106,7 +106,10 @@ namespace CalreVo.Kernel
                 this.columnTexte_Statut = new DataColumn("Texte_Statut", typeof(string));
                 this.columnDescription = new DataColumn("Description", typeof(string));
                 this.columnChaine_Options = new DataColumn("Chaine_Options", typeof(string));
-                this.Columns.AddRange(new DataColumn[] { columnCle_Licence, columnCle_Produit, columnIL, columnVL, columnCRCE, columnNom_Produit, columnNom_Version, columnNU, columnOpen, columnValide, columnTexte_Statut, columnDescription, columnChaine_Options });
+                foreach (DataColumn colonne in new DataColumn[] { columnCle_Licence, columnCle_Produit, columnIL, columnVL, columnCRCE, columnNom_Produit, columnNom_Version, columnNU, columnOpen, columnValide, columnTexte_Statut, columnDescription, columnChaine_Options })
+                {
+                    this.Columns.Add(colonne);
+                }
                 this.Constraints.Add(new UniqueConstraint("Constraint1", new DataColumn[] { this.columnCle_Licence }, true));
                 this.columnCle_Licence.AllowDBNull = false;
                 this.columnCle_Licence.Unique = true;

@@ -120,7 +120,10 @@ namespace CalreVo.Kernel
                 this.columnstr_Users_Perm = new DataColumn("str_Users_Perm", typeof(string));
                 this.columnstr_Users_Temp = new DataColumn("str_Users_Temp", typeof(string));
                 this.columnDL_Date = new DataColumn("DL_Date", typeof(DateTime));
-                this.Columns.AddRange(new DataColumn[] { columnPath, columnIL, columnVL, columnCle_Produit, columnNC, columnCRCE, columnDescription, columnDescription_1ere_ligne, columnNb_Users_Perm, columnNb_Users_Temp, columnstr_Users_Perm, columnstr_Users_Temp, columnDL_Date });
+                foreach (DataColumn colonne in new DataColumn[] { columnPath, columnIL, columnVL, columnCle_Produit, columnNC, columnCRCE, columnDescription, columnDescription_1ere_ligne, columnNb_Users_Perm, columnNb_Users_Temp, columnstr_Users_Perm, columnstr_Users_Temp, columnDL_Date })
+                {
+                    this.Columns.Add(colonne);
+                }
                 this.Constraints.Add(new UniqueConstraint("Constraint1", new DataColumn[] { this.columnIL, this.columnNC }, true));
             }
         }
@@ -279,7 +282,10 @@ namespace CalreVo.Kernel
                 this.columnNb_Parties = new DataColumn("Nb_Parties", typeof(int));
                 this.columnAvecCRCE = new DataColumn("AvecCRCE", typeof(bool));
                 this.columnDL2023 = new DataColumn("DL2023", typeof(bool));
-                this.Columns.AddRange(new DataColumn[] { columnCle_Produit, columnNom_Produit, columnNom_Version, columnIL, columnVL, columnCLV, columnNb_Parties, columnAvecCRCE, columnDL2023 });
+                foreach (DataColumn colonne in new DataColumn[] { columnCle_Produit, columnNom_Produit, columnNom_Version, columnIL, columnVL, columnCLV, columnNb_Parties, columnAvecCRCE, columnDL2023 })
+                {
+                    this.Columns.Add(colonne);
+                }
                 this.Constraints.Add(new UniqueConstraint("Constraint1", new DataColumn[] { this.columnCle_Produit }, true));
             }
         }

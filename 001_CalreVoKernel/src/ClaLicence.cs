@@ -408,7 +408,7 @@ namespace CalreVo.Kernel
             {
                 oCA.Valider_Temporaire();
             }
-            if (oCA.Valide && _oLicenceManager.Blacklist != null)
+            if (oCA.Valide)
             {
                 _oLicenceManager.Blacklist.Verifier_CA_Monoposte(oCA);
             }

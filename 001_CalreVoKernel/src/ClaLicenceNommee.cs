@@ -267,7 +267,7 @@ namespace CalreVo.Kernel
                 {
                     Controler_CA_Doublon(oCA);
                 }
-                if (oCA.Valide && !_oLicenceManager.Blacklist.Verifier_CA_SLN(oCA))
+                if (oCA.Valide && !_oLicenceManager.Blacklist.Verifier_CA_SLN(oCA) && !_Trace_CA_BL.Contains(oCA.CA_Clean))
                 {
                     _Trace_CA_BL += oCA.CA_Clean + ";";
                 }

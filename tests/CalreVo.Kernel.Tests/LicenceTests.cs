@@ -120,7 +120,7 @@ namespace CalreVo.Kernel.Tests
         }
 
         [Fact]
-        public void Licence_WithoutKeyOrWorkstationKeyIsNotValid_AndAFailedSaveAddsNoKey()
+        public void Licence_WithABadKeyNoKeyOrNoWorkstationKeyIsNotValid_AndAFailedSaveAddsNoKey()
         {
             using var fermeur = new FermeurMsgBox();
             claClePosteRoot oCP = new claClePoste();
@@ -133,7 +133,14 @@ namespace CalreVo.Kernel.Tests
             var oLicence = new ClaLicence(ref oManager, "0000", table);
             Assert.Equal(new ArrayList { "0000" }, oLicence.Get_List_CRCE());
 
-            // The workstation key was never read, so the keys are not even loaded.
+            // Its one key is malformed: the licence is not valid and says why.
+            oLicence.Charger_Liste_CA();
+            Assert.False(oLicence.Valide);
+            Assert.Equal("E#0306", oLicence.Code_Erreur);
+            Assert.Equal("[0306] Erreur de saisie de la clé d'activation.", oLicence.Message_Erreur);
+            Assert.Equal("Non Valide", Assert.Single(oLicence.Dic_CA.Values).Texte_Statut);
+
+            // The workstation key was never read, so the manager would not even load the keys.
             Assert.False(oLicence.Valider_Licence());
             Assert.Equal("E#0312", oLicence.Code_Erreur);
 

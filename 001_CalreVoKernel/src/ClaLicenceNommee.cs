@@ -89,11 +89,13 @@ namespace CalreVo.Kernel
             _Nouvelle = p_Nouvelle;
         }
 
-        /// <summary>An existing licence file, read by the application or by the administration.</summary>
+        /// <summary>
+        /// An existing licence file, read by the application or by the administration; its server
+        /// key is read from the file.
+        /// </summary>
         public ClaLicenceNommee(ref claLicenceManagerServeurLN p_oLicenceManager, bool p_Administration)
         {
             _oLicenceManager = p_oLicenceManager;
-            _oClePoste = p_oLicenceManager.ClePoste;
         }
 
         #region "Propriétés"

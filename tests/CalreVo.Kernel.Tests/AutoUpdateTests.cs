@@ -1,7 +1,6 @@
 using System;
 using System.IO;
 using System.Net;
-using System.Windows.Forms;
 using CalreVo.Kernel;
 using Stubs.UpdateServer;
 using Xunit;
@@ -17,7 +16,8 @@ namespace CalreVo.Kernel.Tests
         [Fact]
         public void AutoUpdate_ReadsTheUpdateListFromTheSite()
         {
-            string l_Produit = Application.ProductName.ToLower();
+            // The product name as the kernel sees it (Application.ProductName depends on the calling assembly under Mono).
+            string l_Produit = Path.GetFileName(claXmlIniManager.Get_UserAppData_Path()).ToLower();
             string l_Site = Path.Combine(Path.GetTempPath(), "kernjobs-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(Path.Combine(l_Site, "download", l_Produit));
             var oSite = new UpdateListener(0, l_Site);

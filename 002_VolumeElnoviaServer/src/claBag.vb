@@ -16,12 +16,14 @@ Public Class claBag
     Private _Date_Purge_Journal As Date = Date.MinValue
 
     Private _dsConfigElnovia As dsConfigElnovia0
+    Private _Warning_Ouverture As String = ""
 
     Public Sub New()
         _oLocal = New ClaLocalisation
 
         If Not _oLocal.ReadLanguage() Then
-            _oJournal.AjouterWarning("Internal Error - claBag.ReadLanguage : File is corrupted and has been recreated.")
+            ' The journal opens only in OnStart: Journal_Ouvrir writes this warning.
+            _Warning_Ouverture = "Internal Error - claBag.ReadLanguage : File is corrupted and has been recreated."
         End If
 
         _oGlobalInfo = New claGlobalInfo()
@@ -94,6 +96,7 @@ Public Class claBag
     ''' </summary>
     Public Sub Journal_Ouvrir(ByVal p_FilePath As String)
         _oJournal = New claJournal(p_FilePath, True)
+        If _Warning_Ouverture.Length > 0 Then _oJournal.AjouterWarning(_Warning_Ouverture)
     End Sub
     Public Sub Journal_AjouterInfo(ByVal p_msg As String)
         ' Purges at most once a day, and only when an info message is logged.

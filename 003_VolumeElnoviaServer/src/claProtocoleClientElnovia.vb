@@ -99,6 +99,15 @@ Public Class claProtocoleClientElnovia
 #Region "Méthodes Publiques"
 
 	'**************************************************************************************************
+	'* Méthode : GestionVersion_Au_Demarrage
+	'* Description : Code page du protocole selon la version du client : ce client est de la version
+	'*               VERSION_VAS_UTF8, à partir de laquelle le protocole passe en UTF8
+	'**************************************************************************************************
+	Public Sub GestionVersion_Au_Demarrage()
+		_Codepage_Protocole = "UTF8"
+	End Sub
+
+	'**************************************************************************************************
 	'* Méthode : Gestion_Erreur_Demande_Client	
 	'* Description : Controle si la demande du Client est en erreur et renvoi le message correspondant
 	'* Paramètres obligatoires : p_Demande_Client , retour du msg d'erreur associé

@@ -347,7 +347,7 @@ namespace CalreVo.Kernel
 					do {
 						l_ByteServeur = new byte[ctReceiveBufferSize];
 						try {
-							li_Longueur_Message = _NetworkStream.Read(l_ByteServeur, 0, _TcpClient.ReceiveBufferSize);
+							li_Longueur_Message = _NetworkStream.Read(l_ByteServeur, 0, l_ByteServeur.Length);
 						}
 						catch (Exception ex2) {
 							_Message_Erreur = "TCP Client NetworkStream Exception (Read Method) : " + ex2.Message;

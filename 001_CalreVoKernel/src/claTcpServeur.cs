@@ -279,12 +279,11 @@ namespace CalreVo.Kernel {
                         f_Buffer = new byte[ctReceiveBufferSize];
                         try
                         {
-                            // The count asked for is the client's ReceiveBufferSize, which is set
-                            // to 1024 to match the buffer length. The two must stay equal or Read
-                            // can overrun f_Buffer. A timeout raises an exception, and the break
+                            // The count asked for is the buffer's length (Linux reports twice the
+                            // ReceiveBufferSize set). A timeout raises an exception, and the break
                             // then leaves only the do loop, so the bytes already gathered are
                             // still decoded.
-                            f_Nb_Octets_Lus = _NetworkStream.Read(f_Buffer, 0, _TcpClient.ReceiveBufferSize); //timeout
+                            f_Nb_Octets_Lus = _NetworkStream.Read(f_Buffer, 0, f_Buffer.Length); //timeout
                         }
                         catch (Exception ex)
                         {

@@ -1,0 +1,30 @@
+Imports System.IO
+Imports Volume_Elnovia_Server
+Imports Xunit
+
+''' <summary>The service started and stopped as mono-service does it (tests of the service share one collection).</summary>
+<Collection("Service")>
+Public Class ServiceTests
+
+    <Fact>
+    Public Sub Service_StartsListensAnswers000AndStops()
+        Dim l_Port = PortLibre()
+        Dim l_Config = Creer_Config(Dossier_Temporaire())
+        Ecrire_Settings(l_Port.ToString(), l_Config)
+
+        Dim l_Service = Demarrer_Service("-d", "-w0")
+        Try
+            Assert.Equal("", Attendre_Service(l_Port))
+        Finally
+            Arreter_Service(l_Service)
+        End Try
+
+        Using l_Client As New ClientElnovia(l_Port)
+            Assert.False(l_Client.Connecte)
+        End Using
+        Dim l_Log = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Example Publisher", "Volume Elnovia Server", "Volume_Elnovia_Server_log.txt")
+        Dim l_Lignes = File.ReadAllLines(l_Log)
+        Assert.EndsWith("Arrêt du service", l_Lignes.Last())
+    End Sub
+
+End Class

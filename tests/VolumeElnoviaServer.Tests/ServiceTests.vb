@@ -27,4 +27,30 @@ Public Class ServiceTests
         Assert.EndsWith("Arrêt du service", l_Lignes.Last())
     End Sub
 
+    <Fact>
+    Public Sub Simulation_CreatesSimCadXAndQueuesTheStudysVoluEditConversion()
+        Dim l_Port = PortLibre()
+        Dim l_Config = Creer_Config(Dossier_Temporaire())
+        Ecrire_Settings(l_Port.ToString(), l_Config)
+        Dim l_Png = Path.Combine(l_Config, "voluedit", "simulation.voluedit.png")
+        Using l_Image As New Drawing.Bitmap(20, 20)
+            l_Image.Save(l_Png, Drawing.Imaging.ImageFormat.Png)
+        End Using
+
+        Dim l_Service = Demarrer_Service("-w0", "-sim")
+        Try
+            Assert.Equal("", Attendre_Service(l_Port))
+            Using l_Client As New ClientElnovia(l_Port)
+                Assert.Equal("", l_Client.Demande("0303020" & "000" & "001" & "ETUDE"))
+            End Using
+            Assert.True(Attendre_Fichier(Path.Combine(l_Config, "voluedit", "simulation.voluedit.bmp")))
+            Assert.True(File.Exists(l_Png))
+        Finally
+            Arreter_Service(l_Service)
+        End Try
+        ' 000 in simulation tests the component again: SimCadX was made by CreateObject (999 if not).
+        Dim l_Log = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Example Publisher", "Volume Elnovia Server", "Volume_Elnovia_Server_log.txt")
+        Assert.Contains("TEST : Code retour SimCadX = 3", File.ReadAllLines(l_Log).Last(Function(l) l.Contains("SimCadX")))
+    End Sub
+
 End Class

@@ -253,10 +253,10 @@ Public Class claDataConfigElnovia
                         .NOM_CHAMP = ""
                     End If
                     ' A missing layout or design flag means the field is used for both.
-                    If ListeKeyVal.TryGetValue(DATA_CUSTOM_FIELD_LAYOUT, .FOR_LAYOUT) = False Then
+                    If Not ListeKeyVal.ContainsKey(DATA_CUSTOM_FIELD_LAYOUT) OrElse ListeKeyVal.TryGetValue(DATA_CUSTOM_FIELD_LAYOUT, .FOR_LAYOUT) = False Then
                         .FOR_LAYOUT = True
                     End If
-                    If ListeKeyVal.TryGetValue(DATA_CUSTOM_FIELD_DESIGN, .FOR_DESIGN) = False Then
+                    If Not ListeKeyVal.ContainsKey(DATA_CUSTOM_FIELD_DESIGN) OrElse ListeKeyVal.TryGetValue(DATA_CUSTOM_FIELD_DESIGN, .FOR_DESIGN) = False Then
                         .FOR_DESIGN = True
                     End If
                     If ListeKeyVal.TryGetValue(DATA_CUSTOM_FIELD_ID, .ID_ELNOVIA) = False Then

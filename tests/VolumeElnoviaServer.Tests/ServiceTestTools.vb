@@ -69,7 +69,7 @@ Friend Module ServiceTestTools
             "<item key=""0"" value=""""><data name=""overlay.type"" value=""ETU"" /><data name=""overlay.classe"" value=""2"" /></item></section>" &
             "<section name=""vmc.elnovia.custom.fields""><item key=""custom.fields.number"" value=""1"" />" &
             "<item key=""0"" value=""""><data name=""custom.field.name"" value=""Client"" /><data name=""custom.field.id"" value=""7"" />" &
-            "<data name=""custom.field.order.number"" value=""1"" /><data name=""custom.field.for.layout"" value=""True"" /><data name=""custom.field.for.design"" value=""True"" /></item></section></sections>")
+            "<data name=""custom.field.order.number"" value=""1"" /></item></section></sections>")
         Return p_Racine
     End Function
 

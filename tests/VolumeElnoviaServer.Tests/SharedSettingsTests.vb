@@ -49,6 +49,7 @@ Public Class SharedSettingsTests
         Assert.True(l_Ds.CONFIG_ELNOVIA.FindByNUM_CONFIG(1).VOLUEDIT_IMAGE)
         Assert.Equal("ETU", l_Ds.CONFIG_OVERLAYS.Single().TYPE_OVERLAY)
         Assert.Equal("Client", l_Ds.CONFIG_CHAMPS.Single().NOM_CHAMP)
+        Assert.True(l_Ds.CONFIG_CHAMPS.Single().FOR_LAYOUT)
 
         Dim l_Absent As New claDataConfigElnovia(Path.Combine(l_Dossier, "absent"))
         Assert.False(l_Absent.Load(l_Ds))

@@ -14,7 +14,10 @@ Public Class ServiceEnMarche
     Public Sub New()
         Ecrire_Settings(Port.ToString(), Config)
         Service = Demarrer_Service("-d", "-w0")
-        Assert.Equal("", Attendre_Service(Port))
+        Dim l_Reponse = Attendre_Service(Port)
+        ' Stopped here on failure: Dispose is not called when the constructor throws.
+        If l_Reponse <> "" Then Arreter_Service(Service)
+        Assert.Equal("", l_Reponse)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -123,6 +123,7 @@ Public Class frmMain
         ' Instancier la fenetre systeme
         '----------------------------------------------------------
         _oWinMain = New claWinMain
+        AddHandler Application.ThreadException, AddressOf _oWinMain.OnApplicationError
 
         ' Initialiser le formulaire
         '----------------------------------------------------------
@@ -200,38 +201,38 @@ Public Class frmMain
         '---------------
         ' Menu principal
         '---------------
-        mnut_Fichier.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Fichier")
-        mnu_Messages.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Afficher les messages du serveur")
-        mnu_Evenements.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Afficher les évenements du service")
-        mnu_Connexions.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Etat des connexions") & "..."
-        mnu_Indexer.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Lancer le programme d'indexation")
-        mnu_AfficherJournalActivite.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Voir le journal d'activité") & "..."
-        mnu_ModeVerbeux.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Mode verbeux")
+        mnut_Fichier.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Fichier")
+        mnu_Messages.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Afficher les messages du serveur")
+        mnu_Evenements.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Afficher les évenements du service")
+        mnu_Connexions.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Etat des connexions") & "..."
+        mnu_Indexer.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Lancer le programme d'indexation")
+        mnu_AfficherJournalActivite.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Voir le journal d'activité") & "..."
+        mnu_ModeVerbeux.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Mode verbeux")
 
-        mnu_Configuration.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Configurer") & "..."
-        mnu_Quitter.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Fermer")
-        mnu_Doc_VAS_Admin.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Voir la documentation administrateur") & " Volume Elnovia Server..."
-        mnu_Doc_VAS_User.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Voir la documentation utilisateur") & " Volume Elnovia Server..."
-        mnu_APropos.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "A propos de %1...", "Volume Elnovia Server Monitor")
+        mnu_Configuration.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Configurer") & "..."
+        mnu_Quitter.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Fermer")
+        mnu_Doc_VAS_Admin.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Voir la documentation administrateur") & " Volume Elnovia Server..."
+        mnu_Doc_VAS_User.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Voir la documentation utilisateur") & " Volume Elnovia Server..."
+        mnu_APropos.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "A propos de %1...", "Volume Elnovia Server Monitor")
 
         '---------------
         ' Menu popups
         '---------------
         ts_pop_Console.Text = "Volume Elnovia Server Monitor"
-        ts_pop_Config.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Configurer %1...", "Volume Elnovia Server")
-        ts_pop_Apropos.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "A propos de %1...", "Volume Elnovia Server Monitor")
-        ts_pop_Quitter.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Quitter %1", "Volume Elnovia Server Monitor")
+        ts_pop_Config.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Configurer %1...", "Volume Elnovia Server")
+        ts_pop_Apropos.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "A propos de %1...", "Volume Elnovia Server Monitor")
+        ts_pop_Quitter.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Quitter %1", "Volume Elnovia Server Monitor")
 
         '---------------
         ' Boutons
         '---------------
-        btn_Start.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Démarrer le service")
-        btn_Stop.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Arrêter le service")
-        btn_Rafraichir.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Rafraîchir")
-        btn_Connexions.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Etat des connexions") & "..."
-        btn_Journal.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Ouvrir journal complet")
-        rad_Messages.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Messages du serveur")
-        rad_Evenements.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Evenements du service")
+        btn_Start.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Démarrer le service")
+        btn_Stop.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Arrêter le service")
+        btn_Rafraichir.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Rafraîchir")
+        btn_Connexions.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Etat des connexions") & "..."
+        btn_Journal.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Ouvrir journal complet")
+        rad_Messages.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Messages du serveur")
+        rad_Evenements.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Evenements du service")
 
         ' Tooltip
         '---------------
@@ -303,10 +304,10 @@ Public Class frmMain
         ' Interrupteur du mode verbeux
         '-------------------------------
         If _Flag_Mode_Trace Then
-            btn_Verbeux.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Désactiver mode verbeux")
+            btn_Verbeux.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Désactiver mode verbeux")
             mnu_ModeVerbeux.Checked = True
         Else
-            btn_Verbeux.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Activer mode verbeux")
+            btn_Verbeux.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Activer mode verbeux")
             mnu_ModeVerbeux.Checked = False
         End If
 
@@ -468,8 +469,8 @@ Public Class frmMain
         ' Si le fichier n'existe pas, afficher la popup
         '----------------------------------------
         If Not My.Computer.FileSystem.FileExists(Chemin) Then
-            Titre = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Journal d'activité")
-            MsgBox(_oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Le journal d'activité n'a pas encore été créé."), MsgBoxStyle.Information, Titre)
+            Titre = _oLocal.GetText(Asy.IdRes, "_#0000", "Journal d'activité")
+            MsgBox(_oLocal.GetText(Asy.IdRes, "_#0000", "Le journal d'activité n'a pas encore été créé."), MsgBoxStyle.Information, Titre)
             Exit Sub
         End If
 
@@ -542,7 +543,7 @@ Public Class frmMain
         ' Ajouter l'indicateur de mode verbeux
         '-------------------------------------
         If _Flag_Mode_Trace Then
-            Me.bar_Status_pan_3.Text = "[ " & _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "VERBEUX") & " ]"
+            Me.bar_Status_pan_3.Text = "[ " & _oLocal.GetText(Asy.IdRes, "_#0000", "VERBEUX") & " ]"
         Else
             Me.bar_Status_pan_3.Text = ""
         End If
@@ -689,7 +690,7 @@ Public Class frmMain
 
             Else
 
-                MsgBox(_oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Le fichier de documentation '%1' n'existe pas.", Chemin), MsgBoxStyle.Exclamation, "Volume Elnovia Server Monitor")
+                MsgBox(_oLocal.GetText(Asy.IdRes, "_#0000", "Le fichier de documentation '%1' n'existe pas.", Chemin), MsgBoxStyle.Exclamation, "Volume Elnovia Server Monitor")
 
             End If
         End If
@@ -723,7 +724,7 @@ Public Class frmMain
         Try
             services = System.ServiceProcess.ServiceController.GetServices()
         Catch E As System.Exception
-            lbl_Statut.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "L'interrogation des services a échoué.")
+            lbl_Statut.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "L'interrogation des services a échoué.")
             lbl_Statut.BackColor = Drawing.Color.Salmon
             btn_Start.Enabled = False
             btn_Stop.Enabled = False
@@ -753,7 +754,7 @@ Public Class frmMain
                 Case ServiceProcess.ServiceControllerStatus.Stopped
                     btn_Start.Enabled = True
                     btn_Stop.Enabled = False
-                    lbl_Statut.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Le service est arrêté.")
+                    lbl_Statut.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Le service est arrêté.")
                     lbl_Statut.BackColor = Drawing.Color.Salmon
                 ' Paused counts as running: Stop stays available, the port shows open and the
                 ' connections commands are enabled.
@@ -761,13 +762,13 @@ Public Class frmMain
                     _Flag_Service_Running = True
                     btn_Start.Enabled = False
                     btn_Stop.Enabled = True
-                    lbl_Statut.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Le service est en pause.")
+                    lbl_Statut.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Le service est en pause.")
                     lbl_Statut.BackColor = Drawing.Color.Orange
                 Case ServiceProcess.ServiceControllerStatus.Running
                     _Flag_Service_Running = True
                     btn_Start.Enabled = False
                     btn_Stop.Enabled = True
-                    lbl_Statut.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Le service est démarré.")
+                    lbl_Statut.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Le service est démarré.")
                     lbl_Statut.BackColor = Drawing.Color.LightGreen
                 ' The pending states set _Flag_Service_Pending, which the start and stop loops
                 ' poll.
@@ -775,25 +776,25 @@ Public Class frmMain
                     _Flag_Service_Pending = True
                     btn_Start.Enabled = False
                     btn_Stop.Enabled = False
-                    lbl_Statut.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Le service est en cours de démarrage.")
+                    lbl_Statut.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Le service est en cours de démarrage.")
                     lbl_Statut.BackColor = Drawing.Color.LightGray
                 Case ServiceProcess.ServiceControllerStatus.StopPending
                     _Flag_Service_Pending = True
                     btn_Start.Enabled = False
                     btn_Stop.Enabled = False
-                    lbl_Statut.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Le service est en train de s'arrêter.")
+                    lbl_Statut.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Le service est en train de s'arrêter.")
                     lbl_Statut.BackColor = Drawing.Color.LightGray
                 Case Else
                     _Flag_Service_Pending = True
                     btn_Start.Enabled = False
                     btn_Stop.Enabled = False
-                    lbl_Statut.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Le service change de statut.")
+                    lbl_Statut.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Le service change de statut.")
                     lbl_Statut.BackColor = Drawing.Color.LightGray
             End Select
         Else
             btn_Start.Enabled = False
             btn_Stop.Enabled = False
-            lbl_Statut.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Le service n'est pas installé ou est désactivé.")
+            lbl_Statut.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Le service n'est pas installé ou est désactivé.")
             lbl_Statut.BackColor = Drawing.Color.Salmon
         End If
 
@@ -801,9 +802,9 @@ Public Class frmMain
         '-------------------------------
         If _Flag_Service_Running Then
             ' The port shown is the one set on the TCP client, not one read from the service.
-            bar_Status_pan_0.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Port %1 ouvert", _oClientTCP.Numero_Port)
+            bar_Status_pan_0.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Port %1 ouvert", _oClientTCP.Numero_Port)
         Else
-            bar_Status_pan_0.Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Port fermé")
+            bar_Status_pan_0.Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Port fermé")
         End If
 
         Return _Flag_Service_Running
@@ -864,9 +865,9 @@ Public Class frmMain
 
                         ' Composer le message avec affichage de l'erreur systeme
                         '-------------------------------------------------------
-                        Chaine_Erreur = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Echec du démarrage du service.")
-                        Chaine_Erreur = Chaine_Erreur & vbCrLf & "(" & _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Il est nécessaire que vous utilisiez un compte Administrateur de votre ordinateur.") & ")"
-                        Chaine_Erreur = Chaine_Erreur & vbCrLf & vbCrLf & _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Erreur rencontrée") & " : " & vbCrLf & ex.Message
+                        Chaine_Erreur = _oLocal.GetText(Asy.IdRes, "_#0000", "Echec du démarrage du service.")
+                        Chaine_Erreur = Chaine_Erreur & vbCrLf & "(" & _oLocal.GetText(Asy.IdRes, "_#0000", "Il est nécessaire que vous utilisiez un compte Administrateur de votre ordinateur.") & ")"
+                        Chaine_Erreur = Chaine_Erreur & vbCrLf & vbCrLf & _oLocal.GetText(Asy.IdRes, "_#0000", "Erreur rencontrée") & " : " & vbCrLf & ex.Message
                         If ex.InnerException IsNot Nothing Then
                             Chaine_Erreur = Chaine_Erreur & "  " & ex.InnerException.Message
                         End If
@@ -951,9 +952,9 @@ Public Class frmMain
 
                         ' Composer le message avec affichage de l'erreur systeme
                         '-------------------------------------------------------
-                        Chaine_Erreur = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Echec de l'arrêt du service.")
-                        Chaine_Erreur = Chaine_Erreur & vbCrLf & "(" & _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Il est nécessaire que vous utilisiez un compte Administrateur de votre ordinateur.") & ")"
-                        Chaine_Erreur = Chaine_Erreur & vbCrLf & vbCrLf & _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Erreur rencontrée") & " : " & vbCrLf & ex.Message
+                        Chaine_Erreur = _oLocal.GetText(Asy.IdRes, "_#0000", "Echec de l'arrêt du service.")
+                        Chaine_Erreur = Chaine_Erreur & vbCrLf & "(" & _oLocal.GetText(Asy.IdRes, "_#0000", "Il est nécessaire que vous utilisiez un compte Administrateur de votre ordinateur.") & ")"
+                        Chaine_Erreur = Chaine_Erreur & vbCrLf & vbCrLf & _oLocal.GetText(Asy.IdRes, "_#0000", "Erreur rencontrée") & " : " & vbCrLf & ex.Message
                         If ex.InnerException IsNot Nothing Then
                             Chaine_Erreur = Chaine_Erreur & "  " & ex.InnerException.Message
                         End If
@@ -1066,7 +1067,7 @@ Public Class frmMain
             ' Connecter la socket
             '--------------------
             If Not (_oClientTCP.Connexion_Serveur()) Then
-                _Chaine_Messages = "?" & _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Connexion impossible au service") & _
+                _Chaine_Messages = "?" & _oLocal.GetText(Asy.IdRes, "_#0000", "Connexion impossible au service") & _
                         ";?" & _oClientTCP.Message_Erreur & ";" & _Chaine_Messages
                 _Flag_Interro_en_cours = False
                 Exit Sub
@@ -1122,7 +1123,7 @@ Public Class frmMain
             If Not (_oClientTCP.Connexion_Serveur()) Then
                 ' A connection failure puts two error lines in front of the existing messages, the
                 ' localised text and then the client's error text.
-                _Chaine_Messages = "?" & _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Connexion impossible au service") & _
+                _Chaine_Messages = "?" & _oLocal.GetText(Asy.IdRes, "_#0000", "Connexion impossible au service") & _
                         ";?" & _oClientTCP.Message_Erreur & ";" & _Chaine_Messages
                 _Flag_Interro_en_cours = False
                 Exit Sub
@@ -1232,7 +1233,7 @@ Public Class frmMain
         ' Creer un objet protocole Client/Elnovia
         '------------------------------------------------------------------
         Dim oProtocoleClientElnovia As New claProtocoleClientElnovia(_oBag.Local, _
-                                                CalreVo.Kernel.Asy.IdRes)
+                                                Asy.IdRes)
 
         ' A new protocol object is built for each request, with the version taken from the
         ' assembly and the Revision resource.
@@ -1350,7 +1351,7 @@ Public Class frmMain
         Me.lvw_Messages.Items.Clear()
         ' Columns(0) exists only after Console_Creer_colonnes_grille, which runs once from
         ' Formulaire_Configurer.
-        Me.lvw_Messages.Columns(0).Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Journal des Evénements")
+        Me.lvw_Messages.Columns(0).Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Journal des Evénements")
         Try
 
 
@@ -1400,7 +1401,7 @@ Public Class frmMain
             ' Afficher message erreur
             '------------------------
             Me.lvw_Messages.Items.Clear()
-            Me.lvw_Messages.Columns(0).Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Journal des Evénements")
+            Me.lvw_Messages.Columns(0).Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Journal des Evénements")
             oLVI = New ListViewItem
             oLVI.Text = ex.ToString
             Me.lvw_Messages.Items.Add(oLVI)
@@ -1426,7 +1427,7 @@ Public Class frmMain
         If _Chaine_Messages.Length = 0 Then
 
             Me.lvw_Messages.Items.Clear()
-            Me.lvw_Messages.Columns(0).Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Messages du serveur")
+            Me.lvw_Messages.Columns(0).Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Messages du serveur")
             _Derniere_chaine_messages = ""
             Exit Sub
         End If
@@ -1442,13 +1443,13 @@ Public Class frmMain
         Me.lvw_Messages.SuspendLayout()
 
         Me.lvw_Messages.Items.Clear()
-        Me.lvw_Messages.Columns(0).Text = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Messages du serveur")
+        Me.lvw_Messages.Columns(0).Text = _oLocal.GetText(Asy.IdRes, "_#0000", "Messages du serveur")
         ' Today and yesterday are taken again at each rebuild, so "@" and "&" resolve against the
         ' current date.
         _Text_Today = Today.ToShortDateString
         _Text_Yesterday = Today.AddDays(-1).ToShortDateString
-        _Text_Connecte = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "connecté")
-        _Text_Deconnecte = _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "déconnecté")
+        _Text_Connecte = _oLocal.GetText(Asy.IdRes, "_#0000", "connecté")
+        _Text_Deconnecte = _oLocal.GetText(Asy.IdRes, "_#0000", "déconnecté")
 
 
         ' Separer toutes les lignes du tableau de message
@@ -1586,20 +1587,20 @@ Public Class frmMain
             '  Connexion max attente
             '-----------------------
             Texte_Date_Resolu = Chaine.Replace(">=", " > ") & " " & _Text_Connecte & ", " & _
-                _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Nombre maximal de connexions atteint") & " !"
+                _oLocal.GetText(Asy.IdRes, "_#0000", "Nombre maximal de connexions atteint") & " !"
 
         ElseIf Chaine.IndexOf(">#") > -1 Then
 
             '   Connexion refusee
             '----------------
             Texte_Date_Resolu = Chaine.Replace(">#", " > ") & " [604] " & _
-                _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Connexion refusée : Toutes les licences sont déjà utilisées")
+                _oLocal.GetText(Asy.IdRes, "_#0000", "Connexion refusée : Toutes les licences sont déjà utilisées")
 
         ElseIf Chaine.IndexOf(">$") > -1 Then
 
             '   Demarrage service
             '----------------
-            Texte_Date_Resolu = Chaine.Replace(">$", " > ") & _oLocal.GetText(CalreVo.Kernel.Asy.IdRes, "_#0000", "Service %1 démarré", "Volume_Elnovia_Server")
+            Texte_Date_Resolu = Chaine.Replace(">$", " > ") & _oLocal.GetText(Asy.IdRes, "_#0000", "Service %1 démarré", "Volume_Elnovia_Server")
 
         Else
 

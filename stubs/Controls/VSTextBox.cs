@@ -16,6 +16,7 @@ namespace CalreVo.Controls
         private readonly TextBox _Box = new TextBox();
         private readonly Button _Rbtn = new Button();
         private int _BoxWidth = 100;
+        private bool _RbtnVisible;
 
         public event EventHandler RightButtonClick;
 
@@ -23,7 +24,7 @@ namespace CalreVo.Controls
         {
             _Label.AutoEllipsis = true;
             _Label.TextAlign = ContentAlignment.MiddleLeft;
-            _Rbtn.Visible = false;
+            _Rbtn.Visible = _RbtnVisible;
             _Rbtn.Text = "...";
             _Rbtn.Click += (s, e) => RightButtonClick?.Invoke(this, EventArgs.Empty);
             _Box.KeyPress += Box_KeyPress;
@@ -65,8 +66,8 @@ namespace CalreVo.Controls
 
         public bool RbtnVisible
         {
-            get => _Rbtn.Visible;
-            set { _Rbtn.Visible = value; Agencer(); }
+            get => _RbtnVisible;
+            set { _RbtnVisible = value; _Rbtn.Visible = value; Agencer(); }
         }
 
         public string BoxText
@@ -100,16 +101,23 @@ namespace CalreVo.Controls
             _Box.Focus();
         }
 
-        protected override void OnResize(EventArgs e)
+        // Autoscaling: the box scales with the control when the form scales to its font.
+        protected override void ScaleControl(SizeF factor, BoundsSpecified specified)
         {
-            base.OnResize(e);
+            if (Autoscaling && (specified & BoundsSpecified.Width) != 0) _BoxWidth = (int)Math.Round(_BoxWidth * factor.Width);
+            base.ScaleControl(factor, specified);
+        }
+
+        protected override void OnLayout(LayoutEventArgs e)
+        {
+            base.OnLayout(e);
             Agencer();
         }
 
         // Label | box (BoxWidth) | button (a square of the control's height, when visible).
         private void Agencer()
         {
-            int l_Bouton = _Rbtn.Visible ? Height : 0;
+            int l_Bouton = _RbtnVisible ? Height : 0;
             int l_Boite = Math.Max(0, Math.Min(_BoxWidth, Width - l_Bouton));
             _Rbtn.SetBounds(Width - l_Bouton, 0, l_Bouton, Height);
             _Box.SetBounds(Width - l_Bouton - l_Boite, 0, l_Boite, Height);

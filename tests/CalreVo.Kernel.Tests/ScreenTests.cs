@@ -22,7 +22,7 @@ namespace CalreVo.Kernel.Tests
         /// Runs p_Afficher, which shows a modal T; once T is visible, p_Piloter reads and drives it.
         /// The form is closed afterwards if p_Piloter left it open, and after 10 s in any case.
         /// </summary>
-        private static void Piloter<T>(Action p_Afficher, Action<T> p_Piloter) where T : Form
+        internal static void Piloter<T>(Action p_Afficher, Action<T> p_Piloter) where T : Form
         {
             Exception erreur = null;
             DateTime limite = DateTime.Now.AddSeconds(10);
@@ -47,7 +47,7 @@ namespace CalreVo.Kernel.Tests
             if (erreur != null) throw new Exception("while driving " + typeof(T).Name, erreur);
         }
 
-        private static C Ctl<C>(Control p_Parent, string p_Nom) where C : Control
+        internal static C Ctl<C>(Control p_Parent, string p_Nom) where C : Control
         {
             return (C)p_Parent.Controls.Find(p_Nom, true).Single();
         }

@@ -9,7 +9,7 @@ namespace CalreVo.Kernel.Tests
 {
     /// <summary>
     /// Automatic update against the stand-in of stubs/UpdateServer, with the HTTP proxy setting pointing
-    /// www.vendor.example at it. Excluded from the build until claAutoUpdate compiles (it needs frmPopUp).
+    /// www.vendor.example at it.
     /// </summary>
     public class AutoUpdateTests
     {

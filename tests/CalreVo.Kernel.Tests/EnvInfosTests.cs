@@ -4,7 +4,7 @@ using Xunit;
 
 namespace CalreVo.Kernel.Tests
 {
-    /// <summary>Environment report. Excluded from the build until claEnvInfos compiles (it needs claLicenceManager).</summary>
+    /// <summary>Environment report.</summary>
     public class EnvInfosTests
     {
         [Fact]

@@ -13,8 +13,7 @@ using Xunit;
 namespace CalreVo.Kernel.Tests
 {
     /// <summary>
-    /// The error report mail as frmErreur.f_EnvoiMailSmtp builds it (frmErreur needs claEnvInfos,
-    /// not yet in the build).
+    /// The error report mail as frmErreur.f_EnvoiMailSmtp builds it.
     /// </summary>
     [Collection("Formulaires")]
     public class MailServiceTests

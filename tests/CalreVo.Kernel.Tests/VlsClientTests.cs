@@ -6,7 +6,6 @@ namespace CalreVo.Kernel.Tests
 {
     /// <summary>
     /// Licence-server client against the stand-in of stubs/VlsServer, which refuses every request.
-    /// Excluded from the build until claClientVLS/claProtocoleClientVLS compile (they need ClaLicenceManagerRoot).
     /// </summary>
     public class VlsClientTests
     {

@@ -441,84 +441,9 @@ namespace CalreVo.Kernel
             _Texte_Statut = _oLocal.GetText(0, "_#0066", "Non Valide");
         }
 
-        /// <summary>
-        /// The texts of ClaLicenceManagerRoot.Set_Message_Erreur_CA, with those of the codes only a
-        /// named licence raises.
-        /// </summary>
         public void Set_Message_Erreur_CA(ref ClaCleActivation p_CA)
         {
-            string sMsg;
-            switch (p_CA.Code_Erreur ?? "")
-            {
-                case "":
-                    sMsg = p_CA.Acceptee ? _oLocal.GetText(0, "_#0027", "Clé acceptée.") : _oLocal.GetText(0, "_#0028", "Clé ignorée.");
-                    break;
-                case "E#0301":
-                case "E#0302":
-                    sMsg = _oLocal.GetText(0, "_#0084", "Un élément technique a peut-être été changé sur ce poste. Veuillez contacter Brightline Systems pour obtenir une nouvelle clé d'activation.");
-                    break;
-                case "E#0303":
-                    sMsg = _oLocal.GetText(0, "_#0092", "La clé temporaire est périmée.");
-                    break;
-                case "E#0306":
-                case "E#0307":
-                case "E#0308":
-                case "E#0309":
-                    sMsg = _oLocal.GetText(0, "_#0230", "Erreur de saisie de la clé d'activation.");
-                    break;
-                case "E#0310":
-                    sMsg = _oLocal.GetText(0, "_#0046", "La partie de clé d'activation (%1) est incorrecte.", p_CA.Partie.ToString());
-                    break;
-                case "E#0311":
-                    sMsg = _oLocal.GetText(0, "_#0231", "La clé d'activation existe déjà.");
-                    break;
-                case "E#0314":
-                case "E#0856":
-                    sMsg = _oLocal.GetText(0, "_#0232", "La clé d'activation est incompatible avec ce logiciel.");
-                    break;
-                case "E#0315":
-                    sMsg = _oLocal.GetText(0, "_#0050", "La clé d'activation est incompatible avec la version de ce logiciel.");
-                    break;
-                case "E#0316":
-                    sMsg = _oLocal.GetText(0, "_#0053", "La clé d'activation n'est afférente à aucun environnement.");
-                    break;
-                case "E#0317":
-                    sMsg = _oLocal.GetText(0, "_#0054", "La clé d'activation est afférente à un environnement.");
-                    break;
-                case "E#0318":
-                    sMsg = _oLocal.GetText(0, "_#0380", "Une licence existe déjà pour cette configuration.");
-                    break;
-                case "E#0319":
-                case "E#0854":
-                    sMsg = _oLocal.GetText(0, "_#0381", "La clé d'activation concerne un autre numéro de configuration.");
-                    break;
-                case "E#0503":
-                    sMsg = _oLocal.GetText(0, "_#0345", "L'utilisation de cette clé d'activation n'est plus autorisée.");
-                    break;
-                case "E#0852":
-                    sMsg = _oLocal.GetText(0, "_#0382", "Ce produit ou cette version de produit n'est pas géré.");
-                    break;
-                case "E#0855":
-                    sMsg = _oLocal.GetText(0, "_#0383", "La clé d'activation concerne un autre environnement.");
-                    break;
-                default:
-                    sMsg = _oLocal.GetText(0, "_#0058", "La clé d'activation n'est pas valide.");
-                    break;
-            }
-            p_CA.Message_Erreur = string.IsNullOrEmpty(p_CA.Code_Erreur) ? sMsg : "[" + p_CA.Code_Erreur.Substring(2) + "] " + sMsg;
-
-            if (p_CA.Acceptee)
-            {
-                p_CA.Texte_Statut = p_CA.Temporaire ? _oLocal.GetText(0, "_#0059", "Temp.->%1", p_CA.DL_Date.ToShortDateString()) : _oLocal.GetText(0, "_#0060", "Permanente");
-            }
-            else if (p_CA.Valide)
-            {
-                p_CA.Texte_Statut = p_CA.Temporaire ? _oLocal.GetText(0, "_#0061", "Temp. (Ignorée)") : _oLocal.GetText(0, "_#0233", "Perm. (Ignorée)");
-            }
-            else
-            {
-                p_CA.Texte_Statut = p_CA.Perimee ? _oLocal.GetText(0, "_#0064", "Périmée") : _oLocal.GetText(0, "_#0066", "Non Valide");
-            }
+            ClaLicenceManagerRoot.Set_Message_Erreur_CA(_oLocal, ClaCleActivation.eTypeCleActivation.ServeurLN, ref p_CA);
         }
         #endregion
 

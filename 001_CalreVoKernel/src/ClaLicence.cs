@@ -375,7 +375,7 @@ namespace CalreVo.Kernel
             _Texte_Statut = _oLocal.GetText(0, "_#0095", "Licence non valide ou non enregistrée.");
         }
 
-        private static string f_Valeur(Dictionary<string, string> p_Ligne, string p_Cle)
+        internal static string f_Valeur(Dictionary<string, string> p_Ligne, string p_Cle)
         {
             string valeur;
             return p_Ligne.TryGetValue(p_Cle, out valeur) && valeur != null ? valeur : "";

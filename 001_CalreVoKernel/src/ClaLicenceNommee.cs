@@ -256,11 +256,11 @@ namespace CalreVo.Kernel
                 claClePosteRoot oClePoste = _oClePoste;
                 ClaCleActivation oCA = new ClaCleActivation(ref oClePoste, ClaCleActivation.eTypeCleActivation.ServeurLN, _LIC_IL, _LIC_VL, _LIC_CLV, _LIC_DL2023);
                 oCA.LIC_NC = _LIC_NC;
-                if (oCA.Decomposer_CA(ClaCleActivation.Grouper_CA(f_Valeur(ligne, KEY_CA_ACTIVATION_KEY).Replace("-", ""))))
+                if (oCA.Decomposer_CA(ClaCleActivation.Grouper_CA(ClaLicence.f_Valeur(ligne, KEY_CA_ACTIVATION_KEY).Replace("-", ""))))
                 {
                     oCA.Valider_CA();
                 }
-                oCA.Description = f_Valeur(ligne, KEY_DESCRIPTION);
+                oCA.Description = ClaLicence.f_Valeur(ligne, KEY_DESCRIPTION);
                 if (oCA.Valide)
                 {
                     oCA.Valider_Partie(oCA.Partie, _LIC_AvecCRCE);
@@ -356,7 +356,7 @@ namespace CalreVo.Kernel
             int nb = 0;
             foreach (Dictionary<string, string> user in _Users)
             {
-                if (f_Valeur(user, KEY_TEMPORAIRE) == p_Temporaire.ToString() && (p_Avec_Perimees || f_User_En_Cours(user)))
+                if (ClaLicence.f_Valeur(user, KEY_TEMPORAIRE) == p_Temporaire.ToString() && (p_Avec_Perimees || f_User_En_Cours(user)))
                 {
                     nb++;
                 }
@@ -366,13 +366,13 @@ namespace CalreVo.Kernel
 
         internal Dictionary<string, string> Chercher_User(string p_Machine, string p_Login)
         {
-            return _Users.Find(u => string.Equals(f_Valeur(u, KEY_MACHINE), p_Machine, StringComparison.OrdinalIgnoreCase)
-                                 && string.Equals(f_Valeur(u, KEY_LOGIN), p_Login, StringComparison.OrdinalIgnoreCase));
+            return _Users.Find(u => string.Equals(ClaLicence.f_Valeur(u, KEY_MACHINE), p_Machine, StringComparison.OrdinalIgnoreCase)
+                                 && string.Equals(ClaLicence.f_Valeur(u, KEY_LOGIN), p_Login, StringComparison.OrdinalIgnoreCase));
         }
 
         internal static bool f_User_En_Cours(Dictionary<string, string> p_User)
         {
-            return DateTimeTools.ISOToDateTime(f_Valeur(p_User, KEY_DATE_FIN)) >= DateTime.Today;
+            return DateTimeTools.ISOToDateTime(ClaLicence.f_Valeur(p_User, KEY_DATE_FIN)) >= DateTime.Today;
         }
 
         /// <summary>Gives the pair an accreditation up to p_Date_Fin, and logs the connection.</summary>
@@ -507,12 +507,6 @@ namespace CalreVo.Kernel
                 }
             }
             return liste;
-        }
-
-        private static string f_Valeur(Dictionary<string, string> p_Ligne, string p_Cle)
-        {
-            string valeur;
-            return p_Ligne.TryGetValue(p_Cle, out valeur) && valeur != null ? valeur : "";
         }
         #endregion
     }

@@ -221,7 +221,13 @@ namespace CalreVo.Kernel
 
         public void Controler_CA_Doublon(ClaCleActivation p_oCA)
         {
-            if (_Dic_CA.ContainsKey(p_oCA.CA_Clean))
+            Controler_CA_Doublon(_Dic_CA, p_oCA);
+        }
+
+        /// <summary>A key already in the list of its licence is a duplicate (ClaLicenceNommee too).</summary>
+        internal static void Controler_CA_Doublon(Dictionary<string, ClaCleActivation> p_Dic_CA, ClaCleActivation p_oCA)
+        {
+            if (p_Dic_CA.ContainsKey(p_oCA.CA_Clean))
             {
                 p_oCA.Declarer_CA_Doublon();
             }
@@ -334,33 +340,45 @@ namespace CalreVo.Kernel
                 case "E#0501":
                     sMsg = _oLocal.GetText(0, "_#0368", "L'utilisation de cette Clé Poste n'est plus autorisée.");
                     break;
-                case "E#0505":
-                    sMsg = _oLocal.GetText(0, "_#0369", "Le fichier de contrôle des licences n'a pas pu être lu.");
-                    break;
-                case "E#0506":
-                    sMsg = _oLocal.GetText(0, "_#0370", "Le fichier de contrôle des licences ne correspond pas à ce produit.");
-                    break;
-                case "E#0507":
-                    sMsg = _oLocal.GetText(0, "_#0371", "Le fichier de contrôle des licences est antérieur à cette version du logiciel.");
-                    break;
                 default:
                     sMsg = _oLocal.GetText(0, "_#0229", "Clé Poste non valide.  Un élément technique a peut-être été changé sur ce poste.");
                     break;
-            }
-            if (!string.IsNullOrEmpty(p_Detail))
-            {
-                sMsg = sMsg + " (" + p_Detail + ")";
             }
 
             _Licence_Refusee = true;
             _Valide = false;
             _Code_Erreur = p_Code_Erreur;
-            _Message_Erreur = "[" + p_Code_Erreur.Substring(2) + "] " + sMsg;
+            _Message_Erreur = f_Message_Erreur_Licence(_oLocal, p_Code_Erreur, p_Detail, sMsg);
             _Texte_Statut = _oLocal.GetText(0, "_#0066", "Non Valide");
         }
         #endregion
 
         #region "Privées"
+        /// <summary>
+        /// The message of a licence error, with the texts of the licence control file's codes,
+        /// which ClaLicenceNommee shares; p_Msg is the licence's own text for the other codes.
+        /// </summary>
+        internal static string f_Message_Erreur_Licence(ClaLocalisation p_oLocal, string p_Code_Erreur, string p_Detail, string p_Msg)
+        {
+            switch (p_Code_Erreur)
+            {
+                case "E#0505":
+                    p_Msg = p_oLocal.GetText(0, "_#0369", "Le fichier de contrôle des licences n'a pas pu être lu.");
+                    break;
+                case "E#0506":
+                    p_Msg = p_oLocal.GetText(0, "_#0370", "Le fichier de contrôle des licences ne correspond pas à ce produit.");
+                    break;
+                case "E#0507":
+                    p_Msg = p_oLocal.GetText(0, "_#0371", "Le fichier de contrôle des licences est antérieur à cette version du logiciel.");
+                    break;
+            }
+            if (!string.IsNullOrEmpty(p_Detail))
+            {
+                p_Msg = p_Msg + " (" + p_Detail + ")";
+            }
+            return "[" + p_Code_Erreur.Substring(2) + "] " + p_Msg;
+        }
+
         private void f_RAZ_Etat()
         {
             _oChaineOptions = new claChaineOptions((int)_LIC_NbParties);
@@ -395,15 +413,7 @@ namespace CalreVo.Kernel
             claClePosteRoot oClePoste = ClePoste;
             ClaCleActivation oCA = new ClaCleActivation(ref oClePoste, _oLicenceManager.Type_Cle, _LIC_IL, _LIC_VL, _LIC_CLV, _LIC_DL2023);
 
-            if (oCA.Decomposer_CA(ClaCleActivation.Grouper_CA(f_Valeur(p_Ligne, KEY_CA_ACTIVATION_KEY).Replace("-", ""))))
-            {
-                oCA.Valider_CA();
-            }
-            oCA.Description = f_Valeur(p_Ligne, KEY_CA_DESCRIPTION);
-            if (oCA.Valide)
-            {
-                oCA.Valider_Partie(oCA.Partie, _LIC_AvecCRCE);
-            }
+            f_Valider_CA_Ligne(oCA, p_Ligne, _LIC_AvecCRCE);
             if (oCA.Valide && oCA.Temporaire)
             {
                 oCA.Valider_Temporaire();
@@ -413,6 +423,20 @@ namespace CalreVo.Kernel
                 _oLicenceManager.Blacklist.Verifier_CA_Monoposte(oCA);
             }
             return oCA;
+        }
+
+        /// <summary>The checks of a key read from a row of a licence file (ClaLicenceNommee too): its form, then its part.</summary>
+        internal static void f_Valider_CA_Ligne(ClaCleActivation p_oCA, Dictionary<string, string> p_Ligne, bool p_AvecCRCE)
+        {
+            if (p_oCA.Decomposer_CA(ClaCleActivation.Grouper_CA(f_Valeur(p_Ligne, KEY_CA_ACTIVATION_KEY).Replace("-", ""))))
+            {
+                p_oCA.Valider_CA();
+            }
+            p_oCA.Description = f_Valeur(p_Ligne, KEY_CA_DESCRIPTION);
+            if (p_oCA.Valide)
+            {
+                p_oCA.Valider_Partie(p_oCA.Partie, p_AvecCRCE);
+            }
         }
 
         /// <summary>

@@ -264,10 +264,10 @@ namespace CalreVo.Kernel
         }
 
         /// <summary>
-        /// The texts of the activation key errors; ClaLicenceNommee uses them too, with the codes only
-        /// a named licence raises (E#0318, E#0319, E#0852 to E#0856).
+        /// The texts of the activation key errors, which ClaLicenceNommee hands on for the codes it
+        /// does not raise alone.
         /// </summary>
-        internal static void Set_Message_Erreur_CA(ClaLocalisation p_oLocal, ClaCleActivation.eTypeCleActivation p_Type_Cle, ref ClaCleActivation p_CA)
+        internal static void Set_Message_Erreur_CA(ClaLocalisation _oLocal, ClaCleActivation.eTypeCleActivation _Type_Cle, ref ClaCleActivation p_CA)
         {
             string sMsg;
 
@@ -276,80 +276,66 @@ namespace CalreVo.Kernel
                 case "":
                     if (p_CA.Acceptee)
                     {
-                        sMsg = p_oLocal.GetText(0, "_#0027", "Clé acceptée.");
+                        sMsg = _oLocal.GetText(0, "_#0027", "Clé acceptée.");
                     }
                     else
                     {
-                        sMsg = p_oLocal.GetText(0, "_#0028", "Clé ignorée.");
+                        sMsg = _oLocal.GetText(0, "_#0028", "Clé ignorée.");
                     }
                     break;
                 case "E#0251":
-                    sMsg = p_oLocal.GetText(0, "_#0029", "L'utilisation d'une clé temporaire a échoué.");
+                    sMsg = _oLocal.GetText(0, "_#0029", "L'utilisation d'une clé temporaire a échoué.");
                     break;
                 case "E#0252":
                 case "E#0253":
-                    sMsg = p_oLocal.GetText(0, "_#0041", "La protection logicielle a mis fin à cette licence temporaire.");
+                    sMsg = _oLocal.GetText(0, "_#0041", "La protection logicielle a mis fin à cette licence temporaire.");
                     break;
                 case "E#0301":
                 case "E#0302":
-                    sMsg = p_oLocal.GetText(0, "_#0084", "Un élément technique a peut-être été changé sur ce poste. Veuillez contacter Brightline Systems pour obtenir une nouvelle clé d'activation.");
+                    sMsg = _oLocal.GetText(0, "_#0084", "Un élément technique a peut-être été changé sur ce poste. Veuillez contacter Brightline Systems pour obtenir une nouvelle clé d'activation.");
                     break;
                 case "E#0303":
-                    sMsg = p_oLocal.GetText(0, "_#0092", "La clé temporaire est périmée.");
+                    sMsg = _oLocal.GetText(0, "_#0092", "La clé temporaire est périmée.");
                     break;
                 case "E#0306":
                 case "E#0307":
                 case "E#0308":
                 case "E#0309":
-                    sMsg = p_oLocal.GetText(0, "_#0230", "Erreur de saisie de la clé d'activation.");
+                    sMsg = _oLocal.GetText(0, "_#0230", "Erreur de saisie de la clé d'activation.");
                     break;
                 case "E#0310":
-                    sMsg = p_oLocal.GetText(0, "_#0046", "La partie de clé d'activation (%1) est incorrecte.", p_CA.Partie.ToString());
+                    sMsg = _oLocal.GetText(0, "_#0046", "La partie de clé d'activation (%1) est incorrecte.", p_CA.Partie.ToString());
                     break;
                 case "E#0311":
-                    sMsg = p_oLocal.GetText(0, "_#0231", "La clé d'activation existe déjà.");
+                    sMsg = _oLocal.GetText(0, "_#0231", "La clé d'activation existe déjà.");
                     break;
                 case "E#0314":
-                case "E#0856":
-                    sMsg = p_oLocal.GetText(0, "_#0232", "La clé d'activation est incompatible avec ce logiciel.");
+                    sMsg = _oLocal.GetText(0, "_#0232", "La clé d'activation est incompatible avec ce logiciel.");
                     break;
                 case "E#0315":
-                    if (p_Type_Cle == ClaCleActivation.eTypeCleActivation.Monoposte)
+                    if (_Type_Cle == ClaCleActivation.eTypeCleActivation.Monoposte)
                     {
-                        sMsg = p_oLocal.GetText(0, "_#0128", "Une nouvelle version du logiciel a été installée sur ce poste. Veuillez saisir la clé d'activation fournie par Brightline Systems.");
+                        sMsg = _oLocal.GetText(0, "_#0128", "Une nouvelle version du logiciel a été installée sur ce poste. Veuillez saisir la clé d'activation fournie par Brightline Systems.");
                     }
                     else
                     {
-                        sMsg = p_oLocal.GetText(0, "_#0050", "La clé d'activation est incompatible avec la version de ce logiciel.");
+                        sMsg = _oLocal.GetText(0, "_#0050", "La clé d'activation est incompatible avec la version de ce logiciel.");
                     }
                     break;
                 case "E#0316":
-                    sMsg = p_oLocal.GetText(0, "_#0053", "La clé d'activation n'est afférente à aucun environnement.");
+                    sMsg = _oLocal.GetText(0, "_#0053", "La clé d'activation n'est afférente à aucun environnement.");
                     break;
                 case "E#0317":
-                    sMsg = p_oLocal.GetText(0, "_#0054", "La clé d'activation est afférente à un environnement.");
-                    break;
-                case "E#0318":
-                    sMsg = p_oLocal.GetText(0, "_#0380", "Une licence existe déjà pour cette configuration.");
-                    break;
-                case "E#0319":
-                case "E#0854":
-                    sMsg = p_oLocal.GetText(0, "_#0381", "La clé d'activation concerne un autre numéro de configuration.");
-                    break;
-                case "E#0852":
-                    sMsg = p_oLocal.GetText(0, "_#0382", "Ce produit ou cette version de produit n'est pas géré.");
-                    break;
-                case "E#0855":
-                    sMsg = p_oLocal.GetText(0, "_#0383", "La clé d'activation concerne un autre environnement.");
+                    sMsg = _oLocal.GetText(0, "_#0054", "La clé d'activation est afférente à un environnement.");
                     break;
                 case "E#0452":
-                    sMsg = p_oLocal.GetText(0, "_#0057", "Volume Licence Server ne gère pas ce produit ou cette version de produit.");
+                    sMsg = _oLocal.GetText(0, "_#0057", "Volume Licence Server ne gère pas ce produit ou cette version de produit.");
                     break;
                 case "E#0503":
-                    sMsg = p_oLocal.GetText(0, "_#0345", "L'utilisation de cette clé d'activation n'est plus autorisée.");
+                    sMsg = _oLocal.GetText(0, "_#0345", "L'utilisation de cette clé d'activation n'est plus autorisée.");
                     break;
                 default:
-                    sMsg = p_oLocal.GetText(0, "_#0058", "La clé d'activation n'est pas valide.");
+                    sMsg = _oLocal.GetText(0, "_#0058", "La clé d'activation n'est pas valide.");
                     break;
             }
 
@@ -362,20 +348,20 @@ namespace CalreVo.Kernel
                 p_CA.Message_Erreur = "[" + p_CA.Code_Erreur.Substring(2) + "] " + sMsg;
             }
 
-            f_Set_Texte_Statut_CA(p_oLocal, ref p_CA);
+            f_Set_Texte_Statut_CA(_oLocal, ref p_CA);
         }
 
-        private static void f_Set_Texte_Statut_CA(ClaLocalisation p_oLocal, ref ClaCleActivation p_CA)
+        private static void f_Set_Texte_Statut_CA(ClaLocalisation _oLocal, ref ClaCleActivation p_CA)
         {
             if (p_CA.Acceptee)
             {
                 if (p_CA.Temporaire)
                 {
-                    p_CA.Texte_Statut = p_oLocal.GetText(0, "_#0059", "Temp.->%1", p_CA.DL_Date.ToShortDateString());
+                    p_CA.Texte_Statut = _oLocal.GetText(0, "_#0059", "Temp.->%1", p_CA.DL_Date.ToShortDateString());
                 }
                 else
                 {
-                    p_CA.Texte_Statut = p_oLocal.GetText(0, "_#0060", "Permanente");
+                    p_CA.Texte_Statut = _oLocal.GetText(0, "_#0060", "Permanente");
                 }
             }
             else
@@ -384,22 +370,22 @@ namespace CalreVo.Kernel
                 {
                     if (p_CA.Temporaire)
                     {
-                        p_CA.Texte_Statut = p_oLocal.GetText(0, "_#0061", "Temp. (Ignorée)");
+                        p_CA.Texte_Statut = _oLocal.GetText(0, "_#0061", "Temp. (Ignorée)");
                     }
                     else
                     {
-                        p_CA.Texte_Statut = p_oLocal.GetText(0, "_#0233", "Perm. (Ignorée)");
+                        p_CA.Texte_Statut = _oLocal.GetText(0, "_#0233", "Perm. (Ignorée)");
                     }
                 }
                 else
                 {
                     if (p_CA.Perimee)
                     {
-                        p_CA.Texte_Statut = p_oLocal.GetText(0, "_#0064", "Périmée");
+                        p_CA.Texte_Statut = _oLocal.GetText(0, "_#0064", "Périmée");
                     }
                     else
                     {
-                        p_CA.Texte_Statut = p_oLocal.GetText(0, "_#0066", "Non Valide");
+                        p_CA.Texte_Statut = _oLocal.GetText(0, "_#0066", "Non Valide");
                     }
                 }
             }

@@ -101,9 +101,8 @@ namespace CalreVo.Kernel
         #region "Propriétés"
         public claCleServeurLN ClePoste { get { return _oClePoste; } }
         public Dictionary<string, ClaCleActivation> Dic_CA { get { return _Dic_CA; } }
-        public List<claOptionLN> Options { get { return _Options; } }
         public bool Nouvelle { get { return _Nouvelle; } }
-        public bool Remplacement { get { return _Remplacement; } set { _Remplacement = value; } }
+        public bool Remplacement { get { return _Remplacement; } }
         public bool Fichier_charge { get { return _Fichier_charge; } }
         public bool Fichier_deplace { get { return _Fichier_deplace; } }
         public byte LIC_IL { get { return _LIC_IL; } set { _LIC_IL = value; } }
@@ -256,15 +255,7 @@ namespace CalreVo.Kernel
                 claClePosteRoot oClePoste = _oClePoste;
                 ClaCleActivation oCA = new ClaCleActivation(ref oClePoste, ClaCleActivation.eTypeCleActivation.ServeurLN, _LIC_IL, _LIC_VL, _LIC_CLV, _LIC_DL2023);
                 oCA.LIC_NC = _LIC_NC;
-                if (oCA.Decomposer_CA(ClaCleActivation.Grouper_CA(ClaLicence.f_Valeur(ligne, KEY_CA_ACTIVATION_KEY).Replace("-", ""))))
-                {
-                    oCA.Valider_CA();
-                }
-                oCA.Description = ClaLicence.f_Valeur(ligne, KEY_DESCRIPTION);
-                if (oCA.Valide)
-                {
-                    oCA.Valider_Partie(oCA.Partie, _LIC_AvecCRCE);
-                }
+                ClaLicence.f_Valider_CA_Ligne(oCA, ligne, _LIC_AvecCRCE);
                 if (oCA.Valide)
                 {
                     Controler_CA_Doublon(oCA);
@@ -334,10 +325,7 @@ namespace CalreVo.Kernel
 
         public void Controler_CA_Doublon(ClaCleActivation p_oCA)
         {
-            if (_Dic_CA.ContainsKey(p_oCA.CA_Clean))
-            {
-                p_oCA.Declarer_CA_Doublon();
-            }
+            ClaLicence.Controler_CA_Doublon(_Dic_CA, p_oCA);
         }
 
         public void Supprimer_Toutes_CA()
@@ -418,32 +406,46 @@ namespace CalreVo.Kernel
                 case "E#0502":
                     sMsg = _oLocal.GetText(0, "_#0379", "L'utilisation de cette Clé SLN n'est plus autorisée.");
                     break;
-                case "E#0505":
-                    sMsg = _oLocal.GetText(0, "_#0369", "Le fichier de contrôle des licences n'a pas pu être lu.");
-                    break;
-                case "E#0506":
-                    sMsg = _oLocal.GetText(0, "_#0370", "Le fichier de contrôle des licences ne correspond pas à ce produit.");
-                    break;
-                case "E#0507":
-                    sMsg = _oLocal.GetText(0, "_#0371", "Le fichier de contrôle des licences est antérieur à cette version du logiciel.");
-                    break;
                 default:
                     sMsg = _oLocal.GetText(0, "_#0346", "Clé SLN non valide.");
                     break;
             }
-            if (!string.IsNullOrEmpty(p_Detail))
-            {
-                sMsg = sMsg + " (" + p_Detail + ")";
-            }
             _Valide = false;
             _Code_Erreur = p_Code_Erreur;
-            _Message_Erreur = "[" + p_Code_Erreur.Substring(2) + "] " + sMsg;
+            _Message_Erreur = ClaLicence.f_Message_Erreur_Licence(_oLocal, p_Code_Erreur, p_Detail, sMsg);
             _Texte_Statut = _oLocal.GetText(0, "_#0066", "Non Valide");
         }
 
+        /// <summary>
+        /// The texts of the workstation licence (ClaLicenceManagerRoot), but those of the codes
+        /// that a named licence raises alone.
+        /// </summary>
         public void Set_Message_Erreur_CA(ref ClaCleActivation p_CA)
         {
             ClaLicenceManagerRoot.Set_Message_Erreur_CA(_oLocal, ClaCleActivation.eTypeCleActivation.ServeurLN, ref p_CA);
+            string sMsg;
+            switch (p_CA.Code_Erreur ?? "")
+            {
+                case "E#0318":
+                    sMsg = _oLocal.GetText(0, "_#0380", "Une licence existe déjà pour cette configuration.");
+                    break;
+                case "E#0319":
+                case "E#0854":
+                    sMsg = _oLocal.GetText(0, "_#0381", "La clé d'activation concerne un autre numéro de configuration.");
+                    break;
+                case "E#0852":
+                    sMsg = _oLocal.GetText(0, "_#0382", "Ce produit ou cette version de produit n'est pas géré.");
+                    break;
+                case "E#0855":
+                    sMsg = _oLocal.GetText(0, "_#0383", "La clé d'activation concerne un autre environnement.");
+                    break;
+                case "E#0856":
+                    sMsg = _oLocal.GetText(0, "_#0232", "La clé d'activation est incompatible avec ce logiciel.");
+                    break;
+                default:
+                    return;
+            }
+            p_CA.Message_Erreur = "[" + p_CA.Code_Erreur.Substring(2) + "] " + sMsg;
         }
         #endregion
 

@@ -13,7 +13,6 @@ namespace CalreVo.Kernel
         private const string KEY_LANGUE = "localisation.language";
         private const string LANGUE_DEFAUT = "fr";
 
-        private readonly string _Module;
         private string _Language = LANGUE_DEFAUT;
 
         public ClaLocalisation() : this("calrevo.kernel.renbetec")
@@ -22,7 +21,6 @@ namespace CalreVo.Kernel
 
         public ClaLocalisation(string p_Module)
         {
-            _Module = p_Module;
         }
 
         /// <summary>The two-letter lower-case code of the current language.</summary>

@@ -85,9 +85,9 @@ namespace CalreVo.Kernel
 			p_chaine1 = addOperateur("AND", p_chaine1, p_chaine2);
 		}
 
-		public static void addAndStr(string p_chaine1, string p_chaine2)
+		public static string addAndStr(string p_chaine1, string p_chaine2)
 		{
-			addOperateur("AND", p_chaine1, p_chaine2);
+			return addOperateur("AND", p_chaine1, p_chaine2);
 		}
 
 		/// <summary>

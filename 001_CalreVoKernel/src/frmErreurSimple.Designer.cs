@@ -118,6 +118,7 @@ namespace CalreVo.Kernel
             // 
             AutoScaleDimensions = new SizeF(6f, 13f);
             AutoScaleMode = AutoScaleMode.Font;
+            AutoSize = true;
             AutoSizeMode = AutoSizeMode.GrowAndShrink;
             ClientSize = new Size(472, 126);
             Controls.Add(lbl_Code_Erreur);

@@ -410,9 +410,9 @@ Public Class claProtocoleServeurElnovia
             If _oServeurElnovia.Queue_Messages.Count > 0 Then
                 _List = ""
                 For Each _Ligne_Msg In _oServeurElnovia.Queue_Messages
-                    If _Ligne_Msg.Contains(_Date_J & " ") Then
+                    If _Ligne_Msg.Substring(1).StartsWith(_Date_J & " ") Then
                         _Ligne_Msg = _Ligne_Msg.Replace(_Date_J & " ", "@")
-                    ElseIf _Ligne_Msg.Contains(_Date_dJ & " ") Then
+                    ElseIf _Ligne_Msg.Substring(1).StartsWith(_Date_dJ & " ") Then
                         _Ligne_Msg = _Ligne_Msg.Replace(_Date_dJ & " ", "&")
                     End If
 

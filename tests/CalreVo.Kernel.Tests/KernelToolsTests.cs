@@ -135,6 +135,7 @@ namespace CalreVo.Kernel.Tests
             SqlTools.addLikeStartFilter(l_Builder, new[] { "dup", "d'u" }, "Nom");
             SqlTools.addAnd(l_Builder, "Actif <> 0");
             Assert.Equal(l_Filtre, l_Builder.ToString());
+            Assert.Equal("Ville = 'Lyon' AND (Actif <> 0 OR Nom = 'x')", SqlTools.addAndStr("Ville = 'Lyon'", "Actif <> 0 OR Nom = 'x'"));
 
             Assert.Equal("'l''eau'", SqlTools.Prepare("l'eau"));
             Assert.Equal("12.5", SqlTools.Prepare(12.5));

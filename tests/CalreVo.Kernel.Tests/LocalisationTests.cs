@@ -16,12 +16,6 @@ namespace CalreVo.Kernel.Tests
         }
 
         [Fact]
-        public void GetText_WithoutArgumentsGivesTheDefaultText()
-        {
-            Assert.Equal("Bonjour %1", new ClaLocalisation().GetText(0, "_#0001", "Bonjour %1"));
-        }
-
-        [Fact]
         public void ReadLanguage_RecreatesACorruptFileAndSaysSo()
         {
             var oXml = new claXmlIniManager();

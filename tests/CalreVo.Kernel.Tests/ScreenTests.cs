@@ -150,6 +150,16 @@ namespace CalreVo.Kernel.Tests
                 Assert.False(Ctl<Label>(frm, "lbl_Code_Erreur").Visible);
                 Assert.False(Ctl<Button>(frm, "btn_Details").Visible);
             });
+
+            // Détails shows the function name below the message, and the form grows to hold it.
+            exception = new claException("Disque plein", "f_Sauver");
+            Piloter<frmErreurSimple>(() => frmErreurSimple.afficherErreur(ref exception, "Erreur"), frm =>
+            {
+                Ctl<Button>(frm, "btn_Details").PerformClick();
+                var l_Details = Ctl<TextBox>(frm, "lbl_details");
+                Assert.Equal("f_Sauver", l_Details.Text);
+                Assert.True(frm.ClientSize.Height >= l_Details.Bottom, frm.ClientSize.Height + " < " + l_Details.Bottom);
+            });
         }
 
         [Fact]

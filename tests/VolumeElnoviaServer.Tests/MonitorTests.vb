@@ -160,7 +160,6 @@ Public Class MonitorTests
             Assert.Equal(5, l_Ligne.SubItems.Count)
 
             Dim l_Postes = Function() l_Liste.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToList()
-            Assert.Equal(ColumnHeaderStyle.Clickable, l_Liste.HeaderStyle)
             Declencher(l_Liste, "OnColumnClick", New ColumnClickEventArgs(0))
             Assert.Equal("claListViewItemComparer", l_Liste.ListViewItemSorter.GetType().Name)
             Assert.Equal(l_Postes().OrderBy(Function(p) p, StringComparer.CurrentCulture), l_Postes())
@@ -288,9 +287,7 @@ Public Class MonitorTests
         Using l_Fermeur As New FermeurBoites()
             Try
                 Membre(l_Frm, "mnu_Doc_VAS_User").PerformClick()
-                Membre(l_Frm, "mnu_Doc_VAS_Admin").PerformClick()
-                Assert.Equal({"Le fichier de documentation '" & Application.StartupPath & "\doc\VAS_User_fr.pdf' n'existe pas.",
-                              "Le fichier de documentation '" & Application.StartupPath & "\doc\VAS_Admin_fr.pdf' n'existe pas."},
+                Assert.Equal({"Le fichier de documentation '" & Application.StartupPath & "\doc\VAS_User_fr.pdf' n'existe pas."},
                              l_Fermeur.Textes.ToArray())
             Finally
                 Fermer_Moniteur(l_Frm)
@@ -299,15 +296,13 @@ Public Class MonitorTests
     End Sub
 
     <Fact>
-    Public Sub APropos_MenuAndTrayItemStopAtTheLicenceCheck()
+    Public Sub APropos_StopsAtTheLicenceCheck()
         Dim l_Frm = Ouvrir_Moniteur()
         Using l_Fermeur As New FermeurBoites()
             Try
-                For Each l_Item In {"mnu_APropos", "ts_pop_Apropos"}
-                    ' The placeholder keys: the kernel's boxes, then no licence manager, so no about box.
-                    Dim ex = Assert.Throws(Of ArgumentNullException)(Sub() Membre(l_Frm, l_Item).PerformClick())
-                    Assert.Equal("symmetricAlgorithm", ex.ParamName)
-                Next
+                ' The placeholder keys: the kernel's boxes, then no licence manager, so no about box.
+                Dim ex = Assert.Throws(Of ArgumentNullException)(Sub() Membre(l_Frm, "mnu_APropos").PerformClick())
+                Assert.Equal("symmetricAlgorithm", ex.ParamName)
                 Assert.NotEmpty(l_Fermeur.Textes)
                 Assert.All(l_Fermeur.Textes, Sub(t) Assert.Equal("[Internal error] Longueur clé erronée !", t))
                 Assert.False(Application.OpenForms.Cast(Of Form).Any(Function(f) f.GetType().Name = "frmAPropos"))

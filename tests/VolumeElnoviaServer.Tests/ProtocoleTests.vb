@@ -101,6 +101,10 @@ Public Class ProtocoleTests
             Dim l_Messages = l_Client.Demande("0303005").Split(";"c)
             Assert.StartsWith("I@", l_Messages(0))
             Assert.EndsWith(">+" & l_Client.Poste & "\user1", l_Messages(0))
+            ' A line of an older day keeps its date, even when its text holds today's.
+            Dim l_Ligne = "I" & Today.AddDays(-3).ToShortDateString() & " 10:00>Rapport du " & Today.ToShortDateString() & " pret"
+            CType(Membre(_Service.Service, "_oServeurElnovia"), claServeurElnovia).Queue_Messages.Enqueue(l_Ligne)
+            Assert.Equal(l_Ligne, l_Client.Demande("0303005").Split(";"c)(0))
             For i = 1 To 40
                 l_Client.Demande("0303007" & "1")
             Next
@@ -177,8 +181,9 @@ Public Class ProtocoleTests
             Assert.StartsWith("ERROR_617", l_Client.Envoyer_Brut("03abcd" & "pas du base64!"))
             Assert.StartsWith("ERROR_1005", l_Client.Demande("0303020" & "01"))
             Assert.StartsWith("ERROR_1001", l_Client.Demande("0303020" & "010" & "009" & "BOITE"))
-            Assert.StartsWith("?", l_Client.Demande("0303020" & "010" & "001" & "ABSENT"))
-            Assert.Contains("ERROR_1006", l_Client.Demande("0303020" & "010" & "001" & "ABSENT"))
+            Dim l_Reponse = l_Client.Demande("0303020" & "010" & "001" & "ABSENT")
+            Assert.StartsWith("?", l_Reponse)
+            Assert.Contains("ERROR_1006", l_Reponse)
             Assert.StartsWith("ERROR_1012", l_Client.Demande("0303020" & "000" & "001" & "ABSENT"))
         End Using
     End Sub

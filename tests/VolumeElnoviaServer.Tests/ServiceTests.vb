@@ -32,10 +32,9 @@ Public Class ServiceTests
         Dim l_Port = PortLibre()
         Dim l_Config = Creer_Config(Dossier_Temporaire())
         Ecrire_Settings(l_Port.ToString(), l_Config)
+        ' The placeholder of the shipped VoluEdit folder, copied with the service's config.
         Dim l_Png = Path.Combine(l_Config, "voluedit", "simulation.voluedit.png")
-        Using l_Image As New Drawing.Bitmap(20, 20)
-            l_Image.Save(l_Png, Drawing.Imaging.ImageFormat.Png)
-        End Using
+        File.Copy(Path.Combine(AppContext.BaseDirectory, "config", "exchange", "simulation.voluedit.png"), l_Png)
 
         Dim l_Service = Demarrer_Service("-w0", "-sim")
         Try

@@ -56,8 +56,10 @@ namespace CalreVo.Kernel
 
             _WaitingUpdate_FilePath = "";
 
-            _ActualVersion = "";
-            _ActualUpdateNumber = 0;
+            // "Major.Minor" and build of the running program: the SDK's "+<revision>" is dropped, missing parts count as 0.
+            string[] wVersion = (Application.ProductVersion.Split('+')[0] + ".0.0").Split('.');
+            _ActualVersion = wVersion[0] + "." + wVersion[1];
+            _ActualUpdateNumber = (int)Math.Round(Conversion.Val(wVersion[2]));
             _LastUpdateNumber = 0;
 
             _Message = "";

@@ -3,35 +3,28 @@ using System.IO;
 using System.Linq;
 using System.Net;
 using System.Net.Sockets;
+using System.Reflection;
 using System.Text;
 using System.Threading;
 using System.Windows.Forms;
 using Timer = System.Windows.Forms.Timer;
 using CalreVo.Kernel;
 using Xunit;
+using static CalreVo.Kernel.Tests.ScreenTests;
 
 namespace CalreVo.Kernel.Tests
 {
     /// <summary>
-    /// The error report mail as frmErreur.f_EnvoiMailSmtp builds it.
+    /// The error report mail sent from frmErreur's Envoyer button over SMTP (f_EnvoiMailSmtp), the
+    /// screens driven from timers (ScreenTests.Piloter).
     /// </summary>
-    [Collection("Formulaires")]
+    [Collection("Screens")]
     public class MailServiceTests
     {
-        private static claMailService f_Email(int p_Port)
+        private static Exception f_Exception()
         {
-            var oEmail = new claMailService();
-            oEmail.SmtpServer = "127.0.0.1";
-            oEmail.SmtpPort = p_Port;
-            oEmail.From = "support@example.test";
-            oEmail.To = "support@example.test";
-            oEmail.Cc = "admin@example.test";
-            oEmail.Cc += ";";
-            oEmail.Cc += "user@example.test";
-            oEmail.Bcc = "";
-            oEmail.Subject = "Anomalie App 1.0 user";
-            oEmail.Body = "Description\r\n\r\nRapport";
-            return oEmail;
+            try { throw new InvalidOperationException("boum"); }
+            catch (Exception ex) { return ex; }
         }
 
         /// <summary>
@@ -69,21 +62,45 @@ namespace CalreVo.Kernel.Tests
         }
 
         /// <summary>
-        /// Answers the preview once it is open: Annuler, or OK with a comment.
+        /// Types a description in frmErreur and clicks Envoyer; answers the preview (Annuler, or OK
+        /// with a comment), closes the message box that ends the sending and returns its text ("" when
+        /// none). Mono shows the VB MsgBox as a MessageBox form, which keeps its text in msgbox_text.
         /// </summary>
-        private static Timer f_Repondre(string p_Commentaire, bool p_OK)
+        private static string f_Envoyer(int p_Port, string p_Commentaire, bool p_OK)
         {
+            var oErreur = new frmErreur { AppName = "App", Version = "1.0", SmtpServer = "127.0.0.1", SmtpPort = p_Port,
+                SupportEmail = "support@example.test", AdminEmail = "admin@example.test", UserEmail = "user@example.test", UserName = "user" };
+            oErreur.Formulaire_Configurer(f_Exception());
+            string l_Message = "";
+            bool l_Repondu = false;
             var oTimer = new Timer { Interval = 50 };
             oTimer.Tick += (s, e) =>
             {
-                var oPreview = Application.OpenForms.OfType<frmMailPreview>().FirstOrDefault();
-                if (oPreview == null || !oPreview.Visible) return;
-                oTimer.Stop();
-                oPreview.Controls.Find("Txt_Comment", true)[0].Text = p_Commentaire;
-                ((Button)oPreview.Controls.Find(p_OK ? "btn_OK" : "btn_Annuler", true)[0]).PerformClick();
+                var oPreview = Application.OpenForms.OfType<frmMailPreview>().FirstOrDefault(f => f.Visible);
+                if (oPreview != null && !l_Repondu)
+                {
+                    l_Repondu = true;
+                    Ctl<TextBox>(oPreview, "Txt_Comment").Text = p_Commentaire;
+                    Ctl<Button>(oPreview, p_OK ? "btn_OK" : "btn_Annuler").PerformClick();
+                }
+                var oBoite = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "MessageBoxForm");
+                if (oBoite == null) return;
+                l_Message = (string)oBoite.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(oBoite);
+                oBoite.Close();
             };
-            oTimer.Start();
-            return oTimer;
+            Piloter<frmErreur>(() => oErreur.ShowDialog(), f =>
+            {
+                Ctl<TextBox>(f, "txt_Description").Text = "Description";
+                using (oTimer)
+                {
+                    oTimer.Start();
+                    Ctl<Button>(f, "btn_Envoyer").PerformClick();
+                }
+                Assert.True(l_Repondu);
+                Ctl<Button>(f, "btn_Abort").PerformClick();
+            });
+            oErreur.Dispose();
+            return l_Message;
         }
 
         [Fact]
@@ -95,22 +112,23 @@ namespace CalreVo.Kernel.Tests
             var oThread = f_Serveur(oEcoute, l_Recu);
             try
             {
-                var oEmail = f_Email(((IPEndPoint)oEcoute.LocalEndpoint).Port);
-                using (f_Repondre("Je sauvegardais", true))
-                    Assert.True(oEmail.ShowMailPreview_Error());
-                Assert.True(oEmail.Send());
-                Assert.False(oEmail.Flag_erreur_transport);
+                Assert.Equal("Un email a été envoyé avec succès.", f_Envoyer(((IPEndPoint)oEcoute.LocalEndpoint).Port, "Je sauvegardais", true));
                 Assert.True(oThread.Join(5000));
                 string l_Texte = l_Recu.ToString();
                 Assert.Contains("MAIL FROM:<support@example.test>", l_Texte);
                 Assert.Contains("RCPT TO:<support@example.test>", l_Texte);
                 Assert.Contains("RCPT TO:<admin@example.test>", l_Texte);
                 Assert.Contains("RCPT TO:<user@example.test>", l_Texte);
-                Assert.Contains("Subject: Anomalie App 1.0 user", l_Texte);
+                // Sujet encodé en "Q" (RFC 2047) pour le "à" de l'heure : ses =XX se lisent comme des %XX.
+                string l_Sujet = Uri.UnescapeDataString(l_Texte.Split('\n').First(l => l.StartsWith("Subject: ")).Replace('=', '%'));
+                Assert.Contains("?Anomalie App 1.0 user sur [" + Environment.MachineName + "] le ", l_Sujet);
                 // Corps en base64 entre la ligne vide après les en-têtes et la ligne "."
                 string l_Donnees = l_Texte.Substring(l_Texte.IndexOf("\n\n", l_Texte.IndexOf("DATA")) + 2);
                 l_Donnees = l_Donnees.Substring(0, l_Donnees.IndexOf("\n.\n")).Replace("\n", "");
-                Assert.Equal("Je sauvegardais\r\n\r\nDescription\r\n\r\nRapport", Encoding.UTF8.GetString(Convert.FromBase64String(l_Donnees)));
+                string l_Corps = Encoding.UTF8.GetString(Convert.FromBase64String(l_Donnees));
+                Assert.StartsWith("Je sauvegardais\r\n\r\nDescription\r\n\r\n", l_Corps);
+                Assert.Contains("Rapport d'erreur App", l_Corps);
+                Assert.Contains("Message : boum", l_Corps);
             }
             finally
             {
@@ -124,12 +142,20 @@ namespace CalreVo.Kernel.Tests
             var oEcoute = new TcpListener(IPAddress.Loopback, 0);
             oEcoute.Start();
             int l_Port = ((IPEndPoint)oEcoute.LocalEndpoint).Port;
-            oEcoute.Stop();
-            var oEmail = f_Email(l_Port);
-            using (f_Repondre("", false))
-                Assert.False(oEmail.ShowMailPreview_Error());
-            Assert.False(oEmail.Send());
-            Assert.True(oEmail.Flag_erreur_transport);
+            var l_Recu = new StringBuilder();
+            f_Serveur(oEcoute, l_Recu);
+            try
+            {
+                // Annuler in the preview: nothing is sent and no message follows.
+                Assert.Equal("", f_Envoyer(l_Port, "", false));
+                Assert.Equal("", l_Recu.ToString());
+            }
+            finally
+            {
+                oEcoute.Stop();
+            }
+            // The port now closed: the failure is told.
+            Assert.Equal("La connexion avec le serveur de messagerie a échoué.\r\nL'email n'a pas pu être envoyé.", f_Envoyer(l_Port, "", true));
         }
     }
 }

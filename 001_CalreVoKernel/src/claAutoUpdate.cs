@@ -56,8 +56,8 @@ namespace CalreVo.Kernel
 
             _WaitingUpdate_FilePath = "";
 
-            // "Major.Minor" and build of the running program: the SDK's "+<revision>" is dropped, missing parts count as 0.
-            string[] wVersion = (Application.ProductVersion.Split('+')[0] + ".0.0").Split('.');
+            // "Major.Minor" and build of the running program, without the SDK's "+<revision>".
+            string[] wVersion = Application.ProductVersion.Split('+')[0].Split('.');
             _ActualVersion = wVersion[0] + "." + wVersion[1];
             _ActualUpdateNumber = (int)Math.Round(Conversion.Val(wVersion[2]));
             _LastUpdateNumber = 0;

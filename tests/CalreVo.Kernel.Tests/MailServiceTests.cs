@@ -21,12 +21,6 @@ namespace CalreVo.Kernel.Tests
     [Collection("Screens")]
     public class MailServiceTests
     {
-        private static Exception f_Exception()
-        {
-            try { throw new InvalidOperationException("boum"); }
-            catch (Exception ex) { return ex; }
-        }
-
         /// <summary>
         /// Answers one SMTP dialogue and keeps what the client sent.
         /// </summary>

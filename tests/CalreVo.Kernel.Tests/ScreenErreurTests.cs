@@ -13,12 +13,6 @@ namespace CalreVo.Kernel.Tests
     [Collection("Screens")]
     public class ScreenErreurTests
     {
-        private static Exception f_Exception()
-        {
-            try { throw new InvalidOperationException("boum"); }
-            catch (Exception ex) { return ex; }
-        }
-
         [Fact]
         public void Erreur_ShowsTheExceptionOpensItsReportAndEndsWithAbort()
         {

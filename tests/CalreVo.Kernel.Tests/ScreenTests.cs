@@ -18,6 +18,13 @@ namespace CalreVo.Kernel.Tests
     [Collection("Screens")]
     public class ScreenTests
     {
+        /// <summary>A thrown exception ("boum"), with its stack trace, for the error screens.</summary>
+        internal static Exception f_Exception()
+        {
+            try { throw new InvalidOperationException("boum"); }
+            catch (Exception ex) { return ex; }
+        }
+
         /// <summary>
         /// Runs p_Afficher, which shows a modal T; once T is visible, p_Piloter reads and drives it.
         /// The form is closed afterwards if p_Piloter left it open, and after 10 s in any case.

@@ -68,7 +68,7 @@ namespace CalreVo.Kernel
             // 
             // btn_Details
             // 
-            btn_Details.Anchor = AnchorStyles.Top | AnchorStyles.Right;
+            btn_Details.Anchor = AnchorStyles.Top | AnchorStyles.Left;
             btn_Details.FlatStyle = FlatStyle.System;
             btn_Details.Location = new Point(304, 91);
             btn_Details.Name = "btn_Details";
@@ -78,7 +78,7 @@ namespace CalreVo.Kernel
             // 
             // btn_ok
             // 
-            btn_ok.Anchor = AnchorStyles.Top | AnchorStyles.Right;
+            btn_ok.Anchor = AnchorStyles.Top | AnchorStyles.Left;
             btn_ok.Location = new Point(385, 91);
             btn_ok.Name = "btn_ok";
             btn_ok.Size = new Size(75, 23);

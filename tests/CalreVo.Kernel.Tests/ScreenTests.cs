@@ -145,7 +145,9 @@ namespace CalreVo.Kernel.Tests
                 Assert.Equal("Erreur", frm.Text);
                 Assert.Equal("Connexion impossible", Ctl<Label>(frm, "lbl_Message").Text);
                 Assert.Equal("0102-0101", Ctl<Label>(frm, "lbl_Code_Erreur").Text);
-                Ctl<Button>(frm, "btn_ok").PerformClick();
+                var btn_ok = Ctl<Button>(frm, "btn_ok");
+                Assert.True(frm.ClientSize.Height >= btn_ok.Bottom, frm.ClientSize.Height + " < " + btn_ok.Bottom);
+                btn_ok.PerformClick();
                 Assert.False(frm.Visible);
             });
 

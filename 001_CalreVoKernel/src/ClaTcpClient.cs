@@ -117,7 +117,7 @@ namespace CalreVo.Kernel
 				_ConnexionTimer.Stop();
 				_Message_Erreur = "TCP Client Closing by Connection Timer.";
 				try {
-					_TcpClient = null;
+					_TcpClient.Close();
 				}
 				catch (Exception) {
 				}

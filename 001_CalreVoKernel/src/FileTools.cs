@@ -150,7 +150,14 @@ namespace CalreVo.Kernel
             sw.Write(f);
             sw.Flush();
             sw.Close();
-            System.IO.File.Delete(file_source + "_temp");
+            if (System.IO.File.Exists(file_source))
+            {
+                System.IO.File.Delete(file_source + "_temp");
+            }
+            else
+            {
+                MyProject.Computer.FileSystem.RenameFile(file_source + "_temp", System.IO.Path.GetFileName(file_source));
+            }
             return true;
         }
 

@@ -106,6 +106,9 @@ namespace CalreVo.Kernel.Tests
             Assert.Equal(Encoding.UTF8, FileTools.GetFileEncoding(l_Utf8));
             using (StreamReader l_Lecteur = FileTools.OpenEncodedTextFileReader(l_Utf8))
                 Assert.Equal("été", l_Lecteur.ReadToEnd());
+            // Converting to another file keeps the source.
+            Assert.True(FileTools.Convert_UTF8_to_ANSI(l_Utf8, Path.Combine(l_Dossier, "data.ansi.xml")));
+            Assert.Equal("été", File.ReadAllText(l_Utf8));
             Assert.True(FileTools.CanWrite(Path.Combine(l_Dossier, "nouveau.txt")));
             Assert.False(File.Exists(Path.Combine(l_Dossier, "nouveau.txt")));
         }

@@ -24,8 +24,11 @@ namespace CalreVo.Kernel
         /// Members must stay in the vtable order of IOleMessageFilter; reordering them makes COM
         /// call the wrong method.
         /// </summary>
+        [PreserveSig]
         int HandleInComingCall(int dwCallType, IntPtr hTaskCaller, int dwTickCount, IntPtr lpInterfaceInfo);
+        [PreserveSig]
         int RetryRejectedCall(IntPtr hTaskCallee, int dwTickCount, int dwRejectType);
+        [PreserveSig]
         int MessagePending(IntPtr hTaskCallee, int dwTickCount, int dwPendingType);
     }
 

@@ -31,18 +31,44 @@ namespace CalreVo.Kernel
 
 		public static void addParentheses(ref string p_chaine1)
 		{
-			// Only the outermost characters are checked after trimming whitespace, so an
-			// already-wrapped condition is not wrapped twice.
-			if (p_chaine1.TrimStart().StartsWith("(") && p_chaine1.TrimEnd().EndsWith(")"))
+			// After trimming whitespace, the condition counts as wrapped only when its first opening
+			// parenthesis closes at its last character, so an already-wrapped condition is not wrapped twice.
+			if (isWrapped(p_chaine1))
 			{
 				return;
 			}
 			p_chaine1 = "(" + p_chaine1 + ")";
 		}
 
+		private static bool isWrapped(string p_chaine1)
+		{
+			string t = p_chaine1.Trim();
+			if (!t.StartsWith("(") || !t.EndsWith(")"))
+			{
+				return false;
+			}
+			int depth = 0;
+			for (int i = 0; i < t.Length; i++)
+			{
+				if (t[i] == '(')
+				{
+					depth++;
+				}
+				else if (t[i] == ')')
+				{
+					depth--;
+					if (depth == 0 && i < t.Length - 1)
+					{
+						return false;
+					}
+				}
+			}
+			return depth == 0;
+		}
+
 		public static string addParenthesesStr(string p_chaine1)
 		{
-			if (p_chaine1.TrimStart().StartsWith("(") && p_chaine1.TrimEnd().EndsWith(")"))
+			if (isWrapped(p_chaine1))
 			{
 				return p_chaine1;
 			}
@@ -52,7 +78,7 @@ namespace CalreVo.Kernel
 		public static void addParentheses(StringBuilder p_chaine1)
 		{
 			// An empty builder stays empty rather than becoming "()".
-			if (p_chaine1.Length == 0 || StringBuilderExtension.VswTrimStart(p_chaine1)[0] == '(' && StringBuilderExtension.VswLast(StringBuilderExtension.VswTrimEnd(p_chaine1)) == ')')
+			if (p_chaine1.Length == 0 || StringBuilderExtension.VswTrimStart(p_chaine1)[0] == '(' && isWrapped(StringBuilderExtension.VswTrimEnd(p_chaine1).ToString()))
 			{
 				return;
 			}

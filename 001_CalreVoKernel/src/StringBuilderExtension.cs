@@ -38,10 +38,5 @@ namespace CalreVo.Kernel
             while (n > 0 && p_Builder[n - 1] == p_Char) n--;
             return p_Builder.Remove(n, p_Builder.Length - n);
         }
-
-        public static char VswLast(StringBuilder p_Builder)
-        {
-            return p_Builder[p_Builder.Length - 1];
-        }
     }
 }

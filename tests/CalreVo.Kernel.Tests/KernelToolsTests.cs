@@ -139,6 +139,8 @@ namespace CalreVo.Kernel.Tests
             SqlTools.addAnd(l_Builder, "Actif <> 0");
             Assert.Equal(l_Filtre, l_Builder.ToString());
             Assert.Equal("Ville = 'Lyon' AND (Actif <> 0 OR Nom = 'x')", SqlTools.addAndStr("Ville = 'Lyon'", "Actif <> 0 OR Nom = 'x'"));
+            // Two groups joined by OR are wrapped as a whole, so AND binds to both.
+            Assert.Equal("Ville = 'Lyon' AND ((Actif = 0) OR (Nom = 'x'))", SqlTools.addAndStr("Ville = 'Lyon'", "(Actif = 0) OR (Nom = 'x')"));
 
             Assert.Equal("'l''eau'", SqlTools.Prepare("l'eau"));
             Assert.Equal("12.5", SqlTools.Prepare(12.5));

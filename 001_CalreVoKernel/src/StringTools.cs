@@ -630,7 +630,7 @@ namespace CalreVo.Kernel
             int l_Occurence = 0;
 
             // Matches do not overlap: "aaaa" with "aa" counts 2.
-            int li_Pos = p_Chaine.IndexOf(p_Sous_Chaine);
+            int li_Pos = p_Sous_Chaine.Length == 0 ? -1 : p_Chaine.IndexOf(p_Sous_Chaine);
             while (li_Pos > -1)
             {
                 l_Occurence += 1;

@@ -167,7 +167,7 @@ namespace CalreVo.Kernel
             {
                 if (clsScreenRect.Width + p_Form.Left + p_Form.Width > clsScreenRect.Width)
                 {
-                    p_Form.Left = 0 - p_Form.Width;
+                    p_Form.Left = 0;
                 }
             }
             else if (p_Form.Left > clsScreenFullRect.Width)
@@ -187,7 +187,7 @@ namespace CalreVo.Kernel
             {
                 if (clsScreenRect.Height + p_Form.Top + p_Form.Height > clsScreenRect.Height)
                 {
-                    p_Form.Top = 0 - p_Form.Height;
+                    p_Form.Top = 0;
                 }
             }
             else if (p_Form.Top > clsScreenFullRect.Height)
@@ -272,22 +272,24 @@ namespace CalreVo.Kernel
             {
                 if (objScreenRec.Left > objScreen.WorkingArea.Left)
                 {
+                    objScreenRec.Width = objScreenRec.Right - objScreen.WorkingArea.Left;
                     objScreenRec.X = objScreen.WorkingArea.Left;
                 }
 
                 if (objScreenRec.Top > objScreen.WorkingArea.Top)
                 {
+                    objScreenRec.Height = objScreenRec.Bottom - objScreen.WorkingArea.Top;
                     objScreenRec.Y = objScreen.WorkingArea.Top;
                 }
 
                 if (objScreenRec.Right < objScreen.WorkingArea.Right)
                 {
-                    objScreenRec.Width = objScreen.WorkingArea.Right;
+                    objScreenRec.Width = objScreen.WorkingArea.Right - objScreenRec.X;
                 }
 
                 if (objScreenRec.Bottom < objScreen.WorkingArea.Bottom)
                 {
-                    objScreenRec.Height = objScreen.WorkingArea.Bottom;
+                    objScreenRec.Height = objScreen.WorkingArea.Bottom - objScreenRec.Y;
                 }
             }
 

@@ -221,7 +221,7 @@ namespace CalreVo.Kernel
             {
                 _Row.Add(Value.Replace(_Separator, _SeparatorReplacement));
             }
-            else if (Value.Contains(_Separator) || (Value.StartsWith("\"") && Value.EndsWith("\"")))
+            else if (Value.Contains(_Separator) || Value.Contains("\n") || Value.Contains("\r") || (Value.StartsWith("\"") && Value.EndsWith("\"")))
             {
                 _Row.Add("\"" + Value.Replace("\"", "\"\"") + "\"");
             }

@@ -168,6 +168,12 @@ namespace CalreVo.Kernel.Tests
             oCsv2.AddValue("x,y");
             oCsv2.Close();
             Assert.Equal("1.5,x_y,", File.ReadAllLines(l_Chemin)[2]);
+
+            // A line break inside a value is quoted, so the record stays whole.
+            var oCsv3 = new claCsvStreamWriter(l_Chemin);
+            oCsv3.AddValue("1\n2");
+            oCsv3.Close();
+            Assert.Equal("\"1\n2\"", File.ReadAllText(l_Chemin).TrimEnd());
         }
 
         [Fact]

@@ -5,6 +5,7 @@ using Microsoft.VisualBasic;
 using System.Windows.Forms;
 using CalreVo.Kernel;
 using System.IO;
+using System.Text;
 
 namespace CalreVo.Kernel
 {
@@ -32,7 +33,7 @@ namespace CalreVo.Kernel
         /// are not kept.
         /// </summary>
         [DllImport("Kernel32", EntryPoint = "GetPrivateProfileStringA")]
-        private static extern int GetPrivateProfileString(string AppName, string KeyName, string KeyDefault, string ReturnedString, int Size, string FileName);
+        private static extern int GetPrivateProfileString(string AppName, string KeyName, string KeyDefault, StringBuilder ReturnedString, int Size, string FileName);
         [DllImport("Kernel32", EntryPoint = "WritePrivateProfileStringA")]
         private static extern int WritePrivateProfileString(string AppName, string KeyName, string keydefault, string FileName);
         private ClaLocalisation v_Local = new ClaLocalisation("calrevo.kernel.vskernel10");
@@ -271,7 +272,7 @@ namespace CalreVo.Kernel
         public string ReadKey(ref string p_Section, ref string p_Key, string p_ValeurDefaut = "")
         {
             string ValeurDefaut = "";
-            string Retour;
+            StringBuilder Retour;
             int Resultat = 0;
 
             if (string.IsNullOrEmpty(FilePath))
@@ -279,7 +280,7 @@ namespace CalreVo.Kernel
                 return "";
             }
 
-            Retour = Strings.Space(v_TailleValeur);
+            Retour = new StringBuilder(v_TailleValeur);
             // The API default is always "", so a return of 0 means the key is missing or empty,
             // and p_ValeurDefaut is returned. Otherwise the result is the count of characters
             // copied.
@@ -289,7 +290,7 @@ namespace CalreVo.Kernel
                 return p_ValeurDefaut;
             }
 
-            return Retour.Substring(0, Resultat);
+            return Retour.ToString();
         }
 
         public void WriteKey(ref string p_Section, ref string p_Key, ref string p_Valeur)

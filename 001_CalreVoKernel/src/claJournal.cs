@@ -119,7 +119,11 @@ namespace CalreVo.Kernel
             {
                 return "";
             }
-            return Microsoft.VisualBasic.CompilerServices.Conversions.ToString(File.ReadAllText(_CheminFichier));
+            using (FileStream l_FS = new FileStream(_CheminFichier, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            using (StreamReader l_SR = new StreamReader(l_FS))
+            {
+                return Microsoft.VisualBasic.CompilerServices.Conversions.ToString(l_SR.ReadToEnd());
+            }
         }
 
         public void AfficherJournal()

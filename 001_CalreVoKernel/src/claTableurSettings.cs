@@ -84,7 +84,7 @@ namespace CalreVo.Kernel
             get { return _Logiciel; }
             set
             {
-                if (value == eVSLogicielTableur.Aucun ||
+                if (value == eVSLogicielTableur.Aucun || value == eVSLogicielTableur.Excel ||
                     (value == eVSLogicielTableur.OpenOfficeCalc && _OpenOffice_Enabled))
                 {
                     _Logiciel = value;

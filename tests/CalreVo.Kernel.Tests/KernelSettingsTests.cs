@@ -145,6 +145,8 @@ namespace CalreVo.Kernel.Tests
             Assert.Equal(oTableur.Numero_Port_DEFAUT, oTableur.Numero_Port);
             Assert.Equal("JJ/MM/AAAA", oTableur.OpenOffice_Format_DateDefaut);
 
+            oTableur.Logiciel = eVSLogicielTableur.Excel;
+            Assert.Equal("Excel", oTableur.NomLogiciel);
             oTableur.Logiciel = eVSLogicielTableur.OpenOfficeCalc;
             oTableur.Numero_Port = 15123;
             oTableur.Update();

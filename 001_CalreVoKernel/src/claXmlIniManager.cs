@@ -430,6 +430,7 @@ namespace CalreVo.Kernel
             _Initialized = false;
             _FilePath = p_IniFilePath;
             f_CreateXmlDoc();
+            _f_ParseLineXml_s_XmlSection = null;
 
             try
             {

@@ -33,6 +33,13 @@ namespace CalreVo.Kernel.Tests
             Assert.Equal("absent", oRelu.GetValue("Connexion", "Autre", "absent"));
             Assert.Contains("connexion", oRelu.Sections.ToArray());
 
+            // An INI file imported twice: the key before the first header is dropped both times.
+            string l_Ini = Path.Combine(f_Dossier(), "essai.ini");
+            File.WriteAllLines(l_Ini, new[] { "perdu=1", "[Connexion]", "Port=9200" });
+            oRelu.ImportIniFile(l_Ini);
+            oRelu.ImportIniFile(l_Ini);
+            Assert.Equal("9200", oRelu.GetValue("connexion", "port"));
+
             // A settings document that no longer parses is not replaced: the error comes back.
             File.WriteAllText(l_Chemin, "<?xml version=\"1.0\"?><sections><section");
             Assert.ThrowsAny<Exception>(() => new claXmlIniManager().Load_ThisPath(l_Chemin));

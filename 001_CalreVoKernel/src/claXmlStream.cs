@@ -29,7 +29,7 @@ namespace CalreVo.Kernel
             _Object = p_object;
             _String = "";
 
-            XmlTextWriter oXmlTextWriter = new XmlTextWriter(memStream, Encoding.UTF8);
+            XmlTextWriter oXmlTextWriter = new XmlTextWriter(memStream, new UTF8Encoding(false));
             XmlSerializer oXmlSerializer = new XmlSerializer(p_object.GetType());
             oXmlSerializer.Serialize(oXmlTextWriter, p_object);
 

@@ -207,6 +207,7 @@ namespace CalreVo.Kernel.Tests
         {
             var oXml = new claXmlStream();
             string l_Texte = oXml.Serialiser(new Contact { Nom = "Léa", Age = 31 });
+            Assert.Equal('<', l_Texte[0]);
             Assert.Contains("<Nom>Léa</Nom>", l_Texte);
             object l_Objet = new Contact();
             new claXmlStream().Deserialiser(l_Texte, ref l_Objet);

@@ -504,9 +504,9 @@ namespace CalreVo.Kernel
             {
                 try
                 {
-                    // Wait is true with a timeout of -1, so the call blocks until the launched
-                    // process exits. Any launch failure is ignored.
-                    Interaction.Shell("Explorer.exe  \"" + strRepertoire + "\"", Microsoft.VisualBasic.AppWinStyle.NormalFocus, true, -1);
+                    // Wait is false, so the call returns as soon as the process is launched.
+                    // Any launch failure is ignored.
+                    Interaction.Shell("Explorer.exe  \"" + strRepertoire + "\"", Microsoft.VisualBasic.AppWinStyle.NormalFocus, false, -1);
                 }
                 catch
                 {

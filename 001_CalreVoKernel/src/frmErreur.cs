@@ -420,6 +420,12 @@ namespace CalreVo.Kernel
 				l_Body += Constants.vbCrLf + Constants.vbCrLf + oEnvInfos.InfosText;
 			}
 
+			// Lecture des paramètres globaux 
+			if (string.IsNullOrEmpty(_SupportEmail))
+			{
+				f_Lire_Kernel_dat();
+			}
+
 			// Adresse du mainteneur
 			oMapi.AddRecipientTo(_SupportEmail);
 			// Adresse de l'utilisateur

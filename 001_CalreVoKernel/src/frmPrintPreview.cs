@@ -441,8 +441,8 @@ namespace CalreVo.Kernel
         }
 
         /// <summary>
-        /// Returns true whenever the print dialog was confirmed, even if the rebuild or Print
-        /// throws, since that exception is not reported. OnReBuild runs first so subscribers
+        /// Returns true when the print dialog was confirmed and the rebuild and Print complete. A
+        /// failure there is shown to the user and returns false. OnReBuild runs first so subscribers
         /// prepare content for a new print pass.
         /// </summary>
         public bool Impression_Lancer()
@@ -470,8 +470,10 @@ namespace CalreVo.Kernel
                     OnReBuild?.Invoke();
                     ctl_Preview.Document.Print();
                 }
-                catch (Exception)
+                catch (Exception Ex)
                 {
+                    Interaction.MsgBox(Ex.Message, MsgBoxStyle.Information, "");
+                    return false;
                 }
 
                 return true;

@@ -536,6 +536,7 @@ namespace CalreVo.Kernel
             txt_PourcentageProgression2.Text = "";
             btn_Annuler.Visible = false;
             _AfficherBoutonAnnuler = false;
+            _pourcentage2 = -1;
             // A later bar-1 or bar-2 update goes through the bar-2 path, which sets Height back to
             // 117, 163, 192 or 238 scaled.
             Height = (int)Math.Round((double)(txt_PourcentageProgression1.Bottom + Conversion.Int(10f * _YScaleFactor)));

@@ -106,6 +106,9 @@ namespace CalreVo.Kernel.Tests
             Assert.Equal(Encoding.UTF8, FileTools.GetFileEncoding(l_Utf8));
             using (StreamReader l_Lecteur = FileTools.OpenEncodedTextFileReader(l_Utf8))
                 Assert.Equal("été", l_Lecteur.ReadToEnd());
+            // Converting to another file keeps the source.
+            Assert.True(FileTools.Convert_UTF8_to_ANSI(l_Utf8, Path.Combine(l_Dossier, "data.ansi.xml")));
+            Assert.Equal("été", File.ReadAllText(l_Utf8));
             Assert.True(FileTools.CanWrite(Path.Combine(l_Dossier, "nouveau.txt")));
             Assert.False(File.Exists(Path.Combine(l_Dossier, "nouveau.txt")));
         }
@@ -136,6 +139,8 @@ namespace CalreVo.Kernel.Tests
             SqlTools.addAnd(l_Builder, "Actif <> 0");
             Assert.Equal(l_Filtre, l_Builder.ToString());
             Assert.Equal("Ville = 'Lyon' AND (Actif <> 0 OR Nom = 'x')", SqlTools.addAndStr("Ville = 'Lyon'", "Actif <> 0 OR Nom = 'x'"));
+            // Two groups joined by OR are wrapped as a whole, so AND binds to both.
+            Assert.Equal("Ville = 'Lyon' AND ((Actif = 0) OR (Nom = 'x'))", SqlTools.addAndStr("Ville = 'Lyon'", "(Actif = 0) OR (Nom = 'x')"));
 
             Assert.Equal("'l''eau'", SqlTools.Prepare("l'eau"));
             Assert.Equal("12.5", SqlTools.Prepare(12.5));
@@ -163,6 +168,12 @@ namespace CalreVo.Kernel.Tests
             oCsv2.AddValue("x,y");
             oCsv2.Close();
             Assert.Equal("1.5,x_y,", File.ReadAllLines(l_Chemin)[2]);
+
+            // A line break inside a value is quoted, so the record stays whole.
+            var oCsv3 = new claCsvStreamWriter(l_Chemin);
+            oCsv3.AddValue("1\n2");
+            oCsv3.Close();
+            Assert.Equal("\"1\n2\"", File.ReadAllText(l_Chemin).TrimEnd());
         }
 
         [Fact]
@@ -196,6 +207,7 @@ namespace CalreVo.Kernel.Tests
         {
             var oXml = new claXmlStream();
             string l_Texte = oXml.Serialiser(new Contact { Nom = "Léa", Age = 31 });
+            Assert.Equal('<', l_Texte[0]);
             Assert.Contains("<Nom>Léa</Nom>", l_Texte);
             object l_Objet = new Contact();
             new claXmlStream().Deserialiser(l_Texte, ref l_Objet);

@@ -1,4 +1,4 @@
-// Stand-in for CADXLib.CadX, the COM automation class of the CAD system that 002 claCadX.vb drives
+// Stand-in for CADXLib.CadX, the COM automation class of the CAD system that the service's claCadX.vb drives
 // (the CAD system is a host program, not rebuilt here). Only the members claCadX calls exist.
 // A design file is read as text: one "CODE=value" line per design code (numeric codes such as
 // #NDESIGNS or L, text codes such as #W$ or BDD$, user fields such as DBREC.USRFD.NUM, REVISION),

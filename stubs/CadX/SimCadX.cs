@@ -1,4 +1,4 @@
-// Stand-in for SimCadXLib.SimCadX, the simulator of the CAD system's COM class that 002 claCadX.vb
+// Stand-in for SimCadXLib.SimCadX, the simulator of the CAD system's COM class that the service's claCadX.vb
 // creates with CreateObject("SimCadXLib.SimCadX") in simulation mode (-sim, -simerr). It opens
 // designs like the CADXLib.CadX stand-in; the ProgId attribute and the full name both match the
 // name CreateObject is given.

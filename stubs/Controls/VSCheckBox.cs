@@ -1,5 +1,5 @@
 // Stand-in for CalreVo.Controls.VSCheckBox of the maker's controls library (not to be had), with the
-// members 004 frmConfig calls: a label on the left and a check box on the right that raises
+// members the monitor's frmConfig calls: a label on the left and a check box on the right that raises
 // CheckedChanged. ImageList and RbtnButtonEnabled are kept as given (frmConfig sets Nothing/False).
 using System;
 using System.Drawing;

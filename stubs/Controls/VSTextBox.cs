@@ -1,5 +1,5 @@
 // Stand-in for CalreVo.Controls.VSTextBox of the maker's controls library (not to be had), with the
-// members 004 frmConfig calls: a label on the left, a text box of BoxWidth on the right and, when
+// members the monitor's frmConfig calls: a label on the left, a text box of BoxWidth on the right and, when
 // RbtnVisible, a button at the far right that raises RightButtonClick. Text and BoxText are one
 // value (frmConfig writes Text and reads BoxText). With BoxDataType Entier the box takes digits only
 // and brings a value outside MinValue..MaxValue back into range when it is left.

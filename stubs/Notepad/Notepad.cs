@@ -1,4 +1,4 @@
-// Stand-in for notepad.exe (another program, not rebuilt here), which the monitor 004 starts with
+// Stand-in for notepad.exe (another program, not rebuilt here), which the monitor starts with
 // Shell("notepad.exe " & path) to show the service's activity log. Like notepad it takes the whole
 // command line as one file name (the monitor does not quote the path, which may hold spaces) and
 // shows the file's text in a window, read-only, one list line per text line (Mono's multiline

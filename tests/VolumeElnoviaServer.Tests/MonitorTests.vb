@@ -5,7 +5,7 @@ Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>
-''' Each command of the monitor 004 through frmMain as the program builds it, against the service
+''' Each command of the monitor through frmMain as the program builds it, against the service
 ''' started on a free loopback port (the settings file points the monitor at it).
 ''' </summary>
 <Collection("Service")>

@@ -6,8 +6,8 @@ Imports System.Windows.Forms
 Imports Microsoft.VisualBasic.ApplicationServices
 
 ''' <summary>
-''' The monitor 004 as its tests reach it: by reflection (its assembly is copied beside the tests,
-''' not referenced, since it shares type names with 002), its frmMain built as the program builds it.
+''' The monitor as its tests reach it: by reflection (its assembly is copied beside the tests,
+''' not referenced, since it shares type names with the service), its frmMain built as the program builds it.
 ''' </summary>
 Friend Module MonitorTools
 

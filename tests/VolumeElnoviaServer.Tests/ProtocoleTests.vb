@@ -25,7 +25,7 @@ Public Class ServiceEnMarche
     End Sub
 End Class
 
-''' <summary>Each request of the protocol, sent by 003's client class over the kernel's ClaTcpClient.</summary>
+''' <summary>Each request of the protocol, sent by the shared library's client class over the kernel's ClaTcpClient.</summary>
 <Collection("Service")>
 Public Class ProtocoleTests
     Implements IClassFixture(Of ServiceEnMarche)

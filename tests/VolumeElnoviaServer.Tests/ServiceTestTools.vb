@@ -8,7 +8,7 @@ Imports Volume_Elnovia_Server
 ''' <summary>
 ''' What the service tests share: the settings file, an env config folder with designs in the CAD
 ''' stand-in's form, the service object started and stopped as mono-service does it, and a client
-''' joined as 004 frmMain.Service_Envoi_Demande_Client joins it.
+''' joined as the monitor's frmMain.Service_Envoi_Demande_Client joins it.
 ''' </summary>
 Friend Module ServiceTestTools
 
@@ -117,7 +117,7 @@ Friend Module ServiceTestTools
 
 End Module
 
-''' <summary>One connection to the service through the kernel's ClaTcpClient and 003's protocol class.</summary>
+''' <summary>One connection to the service through the kernel's ClaTcpClient and the shared library's protocol class.</summary>
 Friend Class ClientElnovia
     Implements IDisposable
 

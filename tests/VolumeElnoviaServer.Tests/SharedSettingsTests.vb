@@ -3,7 +3,7 @@ Imports CalreVo.Kernel
 Imports Volume_Elnovia_Server
 Imports Xunit
 
-''' <summary>003's classes: settings file, env config files, client side of the protocol.</summary>
+''' <summary>The shared library's classes: settings file, env config files, client side of the protocol.</summary>
 <Collection("Service")>
 Public Class SharedSettingsTests
 

@@ -7,7 +7,7 @@ namespace CalreVo.Kernel
     /// <summary>
     /// Network (UNC) form of a path (frmConfigLicenceNommee). A UNC path is kept as it is; a path
     /// on a mounted network share is given as \\server\share\rest, as Windows does for a mapped
-    /// drive (004 frmConfig.vb, Chemin_Reseau_Mappe). Windows' WNetGetUniversalName and WMI are not
+    /// drive (the monitor's frmConfig.vb, Chemin_Reseau_Mappe). Windows' WNetGetUniversalName and WMI are not
     /// to be had here: the mounted shares (SMB/CIFS) are read from the system's mount table.
     /// </summary>
     public class ClaFileSystemManager

@@ -45,7 +45,7 @@ namespace CalreVo.Kernel
         /// Section that lines read from an INI file are added to. It stays set from one line to the
         /// next until the next header.
         /// </summary>
-        private XmlElement? _f_ParseLineXml_s_XmlSection = null;
+        private XmlElement? _IniSection = null;
 
         private string _FilePath = "";
         /// <summary>
@@ -430,7 +430,7 @@ namespace CalreVo.Kernel
             _Initialized = false;
             _FilePath = p_IniFilePath;
             f_CreateXmlDoc();
-            _f_ParseLineXml_s_XmlSection = null;
+            _IniSection = null;
 
             try
             {
@@ -1378,7 +1378,7 @@ namespace CalreVo.Kernel
                 w_LigneIni = w_LigneIni.TrimEnd(']');
                 // A repeated header creates a second section of the same name. "[]" yields null,
                 // so the following items are dropped until the next header.
-                _f_ParseLineXml_s_XmlSection = f_CreateSection(w_LigneIni);
+                _IniSection = f_CreateSection(w_LigneIni);
                 return;
             }
 
@@ -1415,7 +1415,7 @@ namespace CalreVo.Kernel
 
             // Lines before the first header have no section and are dropped. Items are appended as
             // read, so a repeated key gives a second item instead of replacing the first.
-            if (_f_ParseLineXml_s_XmlSection is not null)
+            if (_IniSection is not null)
             {
                 l_XmlItem = _XmlDoc.CreateElement("item");
                 l_XmlAttribute = _XmlDoc.CreateAttribute("key");
@@ -1424,7 +1424,7 @@ namespace CalreVo.Kernel
                 l_XmlAttribute = _XmlDoc.CreateAttribute("value");
                 l_XmlAttribute.Value = l_Value;
                 l_XmlItem.Attributes.SetNamedItem(l_XmlAttribute);
-                _f_ParseLineXml_s_XmlSection.AppendChild(l_XmlItem);
+                _IniSection.AppendChild(l_XmlItem);
                 return;
             }
         }

@@ -84,9 +84,9 @@ namespace CalreVo.Kernel
             {
                 try
                 {
-                    var obj = new OLEMessageFilter();
+                    var oFilter = new OLEMessageFilter();
                     IOleMessageFilter oldFilter = null;
-                    CoRegisterMessageFilter(obj, ref oldFilter);
+                    CoRegisterMessageFilter(oFilter, ref oldFilter);
                     _blnStarted = true;
                     _NbErrors = 0;
                 }

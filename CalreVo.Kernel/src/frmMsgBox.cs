@@ -236,10 +236,10 @@ namespace CalreVo.Kernel
             frmMsgBox.Message.Text = p_Message;
             // Only explicit "\r\n" breaks are counted, not wrapped lines. Each break beyond four
             // adds 16 pixels, so 7 breaks make the form 48 pixels taller.
-            int num = StringTools.Compter_Occurences(p_Message, "\r\n");
-            if (num > 4)
+            int l_NbSautsLigne = StringTools.Compter_Occurences(p_Message, "\r\n");
+            if (l_NbSautsLigne > 4)
             {
-                frmMsgBox.Height = frmMsgBox.Height + (num - 4) * 16;
+                frmMsgBox.Height = frmMsgBox.Height + (l_NbSautsLigne - 4) * 16;
             }
 
             frmMsgBox.ShowDialog(p_owner);

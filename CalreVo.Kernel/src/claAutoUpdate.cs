@@ -149,7 +149,7 @@ namespace CalreVo.Kernel
 
         public bool CheckUpdate()
         {
-            object wStrUrlFile;
+            string wStrUrlFile;
             wStrUrlFile = _Distant_UpdateDir + Application.ProductName.ToLower() + UPDATE_FILENAME;
             string wTmpFileName;
             wTmpFileName = Path.GetTempFileName();
@@ -157,7 +157,7 @@ namespace CalreVo.Kernel
             _DownloadFileName = "";
             _DownloadFileSize = 0L;
             _Message = "";
-            if (!_oClientWeb.DownloadFile(Conversions.ToString(wStrUrlFile), wTmpFileName))
+            if (!_oClientWeb.DownloadFile(wStrUrlFile, wTmpFileName))
             {
                 if (!_oClientWeb.CheckInternet())
                 {
@@ -211,7 +211,7 @@ namespace CalreVo.Kernel
 
         public bool DownloadUpdateFile()
         {
-            object wStrUrlFile;
+            string wStrUrlFile;
             wStrUrlFile = _Distant_UpdateDir + _DownloadFileName;
             _Message = "";
             if (!_DownloadFileExists)
@@ -230,7 +230,7 @@ namespace CalreVo.Kernel
             string wMessageDownload;
             var oJournal = new claJournal(_Log_FilePath, true);
             oJournal.AjouterInfo(" Début téléchargement de " + _DownloadFileName);
-            if (!_oClientWeb.DownloadFile(Conversions.ToString(wStrUrlFile), _WaitingUpdate_FilePath))
+            if (!_oClientWeb.DownloadFile(wStrUrlFile, _WaitingUpdate_FilePath))
             {
                 wMessageDownload = _oClientWeb.Message;
                 if (!_oClientWeb.CheckInternet())

@@ -122,7 +122,7 @@ namespace CalreVo.Kernel
             using (FileStream l_FS = new FileStream(_CheminFichier, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
             using (StreamReader l_SR = new StreamReader(l_FS))
             {
-                return Microsoft.VisualBasic.CompilerServices.Conversions.ToString(l_SR.ReadToEnd());
+                return l_SR.ReadToEnd();
             }
         }
 

@@ -214,7 +214,7 @@ namespace CalreVo.Kernel
 		private void frmColorPicker_Activated(object sender, EventArgs e)
 		{
 			Point Position = this.Location;
-			Position.X = (int)Math.Round((double)(Position.X + this.Width / 2.0));
+			Position.X = (int)Math.Round(Position.X + this.Width / 2.0);
 			
 			var Ecran = Screen.FromPoint(Position);
 			if (Ecran == null)

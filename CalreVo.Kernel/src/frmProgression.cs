@@ -525,8 +525,8 @@ namespace CalreVo.Kernel
             f_Init_ScaleFactor();
             lbl_Etat.Visible = false;
             lbl_TexteEtat1.Visible = false;
-            bar_Progression1.Top = (int)Math.Round((double)(lbl_Titre.Bottom + Conversion.Int(20f * _YScaleFactor)));
-            txt_PourcentageProgression1.Top = (int)Math.Round((double)(bar_Progression1.Bottom + Conversion.Int(3f * _YScaleFactor)));
+            bar_Progression1.Top = (int)Math.Round(lbl_Titre.Bottom + Conversion.Int(20f * _YScaleFactor));
+            txt_PourcentageProgression1.Top = (int)Math.Round(bar_Progression1.Bottom + Conversion.Int(3f * _YScaleFactor));
             bar_Progression1.Value = 0;
             lbl_TexteEtat1.Text = "";
             lbl_TexteEtat1.Text = "";
@@ -539,7 +539,7 @@ namespace CalreVo.Kernel
             _pourcentage2 = -1;
             // A later bar-1 or bar-2 update goes through the bar-2 path, which sets Height back to
             // 117, 163, 192 or 238 scaled.
-            Height = (int)Math.Round((double)(txt_PourcentageProgression1.Bottom + Conversion.Int(10f * _YScaleFactor)));
+            Height = (int)Math.Round(txt_PourcentageProgression1.Bottom + Conversion.Int(10f * _YScaleFactor));
         }
 
         public void ModifierProgression1(short p_Pourcentage, string p_Etat = "")
@@ -645,11 +645,11 @@ namespace CalreVo.Kernel
                 // 46. All are scaled, so with a factor of 1.25, 238 becomes Int(297.5) = 297.
                 if (_AfficherBoutonAnnuler)
                 {
-                    Height = (int)Math.Round((double)Conversion.Int(163f * _YScaleFactor));
+                    Height = (int)Math.Round(Conversion.Int(163f * _YScaleFactor));
                 }
                 else
                 {
-                    Height = (int)Math.Round((double)Conversion.Int(117f * _YScaleFactor));
+                    Height = (int)Math.Round(Conversion.Int(117f * _YScaleFactor));
                 }
             }
             else
@@ -661,11 +661,11 @@ namespace CalreVo.Kernel
                 {
                     if (_AfficherBoutonAnnuler)
                     {
-                        Height = (int)Math.Round((double)Conversion.Int(238f * _YScaleFactor));
+                        Height = (int)Math.Round(Conversion.Int(238f * _YScaleFactor));
                     }
                     else
                     {
-                        Height = (int)Math.Round((double)Conversion.Int(192f * _YScaleFactor));
+                        Height = (int)Math.Round(Conversion.Int(192f * _YScaleFactor));
                     }
                     bar_Progression2.Visible = true;
                 }

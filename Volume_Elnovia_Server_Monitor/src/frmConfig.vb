@@ -102,7 +102,7 @@ Public Class frmConfig
         txt_Num_Port_Serveur.ReadOnly = Not chk_Num_Port_Serveur.Checked
         ' When the checkbox is cleared, the port is forced back to the default 16000 and made
         ' read-only.
-        If Not chk_Num_Port_Serveur.Checked Then txt_Num_Port_Serveur.Text = "16000"
+        If Not chk_Num_Port_Serveur.Checked Then txt_Num_Port_Serveur.Text = claGlobalSettings.LISTENING_PORT_ELNOVIA_SERVER_DEFAUT
     End Sub
     '------------------------------------------------------------------------------------------------------
     ' Configuration du formulaire
@@ -130,7 +130,7 @@ Public Class frmConfig
             txt_Num_Port_Serveur.BoxText = .Elnovia_Listening_port
             ' A stored port equal to the default shows as unchecked, so saving writes "16000" back
             ' unchanged.
-            chk_Num_Port_Serveur.Checked = Not (.Elnovia_Listening_port = "16000")
+            chk_Num_Port_Serveur.Checked = Not (.Elnovia_Listening_port = claGlobalSettings.LISTENING_PORT_ELNOVIA_SERVER_DEFAUT)
             txt_RepertoireElnovia.Text = .Elnovia_Config_Directory
         End With
     End Sub
@@ -182,7 +182,7 @@ Public Class frmConfig
                 MsgBox(_oLocal.GetText(Asy.IdRes, "_#0000", "L'accès à la base de registre est impossible,%/la modification du démarrage automatique n'a pu être prise en compte"), _
                                              MsgBoxStyle.Exclamation, Me.Text)
             End If
-            If chk_Num_Port_Serveur.Checked Then .Elnovia_Listening_port = txt_Num_Port_Serveur.BoxText Else .Elnovia_Listening_port = "16000"
+            If chk_Num_Port_Serveur.Checked Then .Elnovia_Listening_port = txt_Num_Port_Serveur.BoxText Else .Elnovia_Listening_port = claGlobalSettings.LISTENING_PORT_ELNOVIA_SERVER_DEFAUT
             .Elnovia_Config_Directory = txt_RepertoireElnovia.BoxText
             .Save()
         End With

@@ -19,20 +19,18 @@ namespace CalreVo.Kernel
 
 		public static string Controle_v1()
 		{
-			ClaRegistryBase claRegistryBase = new ClaRegistryBase();
-			string text2;
+			ClaRegistryBase l_Reg = new ClaRegistryBase();
+			string l_SubKey_SQLServer_Instance;
 			// The native registry view is tried first. When it has no subkeys, the WOW6432Node
 			// view is used, and the flag makes the report show "WOW64 Emulator: True".
-			string[] subKeys = claRegistryBase.GetSubKeys(Registry.LocalMachine, text2 = "SOFTWARE\\Microsoft\\Microsoft SQL Server");
-			bool flag = false;
-			if (subKeys.GetUpperBound(0) == -1)
+			string[] l_Keys = l_Reg.GetSubKeys(Registry.LocalMachine, l_SubKey_SQLServer_Instance = "SOFTWARE\\Microsoft\\Microsoft SQL Server");
+			bool l_Is_Wow6432_Node = false;
+			if (l_Keys.GetUpperBound(0) == -1)
 			{
-				string text;
-				subKeys = claRegistryBase.GetSubKeys(Registry.LocalMachine, text = "SOFTWARE\\WOW6432NODE\\Microsoft\\Microsoft SQL Server");
-				flag = true;
-				text2 = text;
+				l_Keys = l_Reg.GetSubKeys(Registry.LocalMachine, l_SubKey_SQLServer_Instance = "SOFTWARE\\WOW6432NODE\\Microsoft\\Microsoft SQL Server");
+				l_Is_Wow6432_Node = true;
 			}
-			ArrayList arrayList = new ArrayList
+			ArrayList l_ValueNames_To_Read = new ArrayList
 			{
 				"Edition",
 				"Version",
@@ -41,61 +39,54 @@ namespace CalreVo.Kernel
 				"SqlProgramDir",
 				"SQLDataRoot"
 			};
-			string text3 = "";
-			if (subKeys.GetUpperBound(0) > -1)
+			string l_Return = "";
+			if (l_Keys.GetUpperBound(0) > -1)
 			{
-				int upperBound = subKeys.GetUpperBound(0);
-				for (int i = 0; i <= upperBound; i++)
+				int l_LastIndex = l_Keys.GetUpperBound(0);
+				for (int i = 0; i <= l_LastIndex; i++)
 				{
 					// Only subkeys starting with "MSSQL." are considered, and there must be at
 					// least one character after the prefix.
-					if (subKeys[i].Length > 6 && (subKeys[i].Substring(0, 6) == "MSSQL."))
+					if (l_Keys[i].Length > 6 && (l_Keys[i].Substring(0, 6) == "MSSQL."))
 					{
-						string text4 = text2 + "\\" + subKeys[i];
-						string text5 = "";
-						string text6 = "";
-						if (string.Compare(claRegistryBase.ReadValue(Registry.LocalMachine, text4, text5, text6), _SQLServerInstanceRef, true) == 0)
+						string l_SubKey = l_SubKey_SQLServer_Instance + "\\" + l_Keys[i];
+						if (string.Compare(l_Reg.ReadValue(Registry.LocalMachine, l_SubKey, "", ""), _SQLServerInstanceRef, true) == 0)
 						{
-							text3 = "ID Instance";
-							text3 = text3.PadRight(19) + ": " + subKeys[i];
-							if (flag)
+							l_Return = "ID Instance";
+							l_Return = l_Return.PadRight(19) + ": " + l_Keys[i];
+							if (l_Is_Wow6432_Node)
 							{
-								text3 = text3 + Environment.NewLine + "WOW64 Emulator".PadRight(19) + ": " + flag.ToString();
+								l_Return = l_Return + Environment.NewLine + "WOW64 Emulator".PadRight(19) + ": " + l_Is_Wow6432_Node.ToString();
 							}
-							text4 = text2 + "\\" + subKeys[i] + "\\Setup";
-							foreach (string item in arrayList)
+							l_SubKey = l_SubKey_SQLServer_Instance + "\\" + l_Keys[i] + "\\Setup";
+							foreach (string l_ValueName in l_ValueNames_To_Read)
 							{
-								string text7 = "";
-								text3 = text3 + Environment.NewLine + item.PadRight(19) + ": " + claRegistryBase.ReadValue(Registry.LocalMachine, text4, item, text7);
+								l_Return = l_Return + Environment.NewLine + l_ValueName.PadRight(19) + ": " + l_Reg.ReadValue(Registry.LocalMachine, l_SubKey, l_ValueName, "");
 							}
 							// The service name is "MSSQL$" followed by the instance name.
-							text3 = text3 + Environment.NewLine + "Service".PadRight(19) + ": " + SystemTools.GetServiceStatus("MSSQL$" + _SQLServerInstanceRef);
+							l_Return = l_Return + Environment.NewLine + "Service".PadRight(19) + ": " + SystemTools.GetServiceStatus("MSSQL$" + _SQLServerInstanceRef);
 							// Only the first matching instance is reported.
 							break;
 						}
 					}
 				}
 			}
-			return text3;
+			return l_Return;
 		}
 
 		public static string Controle_v2()
 		{
-			bool flag = false;
-			string result;
-			string text2;
-			string sub_key;
+			bool l_Is_Wow6432_Node = false;
+			string l_SubKey_SQLServer_Instance;
 			// Column 0 of each row is compared with the instance name, and column 1 is used as the
 			// subkey that holds the instance's Setup key.
-			string[,] array = new ClaRegistryBase().ReadKey(Registry.LocalMachine, text2 = (sub_key = (result = "SOFTWARE\\Microsoft\\Microsoft SQL Server")) + "\\Instance Names\\SQL");
-			if (array.GetUpperBound(0) == -1)
+			string[,] l_Data = new ClaRegistryBase().ReadKey(Registry.LocalMachine, (l_SubKey_SQLServer_Instance = "SOFTWARE\\Microsoft\\Microsoft SQL Server") + "\\Instance Names\\SQL");
+			if (l_Data.GetUpperBound(0) == -1)
 			{
-				string text;
-				array = new ClaRegistryBase().ReadKey(Registry.LocalMachine, text = (sub_key = (text2 = "SOFTWARE\\WOW6432NODE\\Microsoft\\Microsoft SQL Server")) + "\\Instance Names\\SQL");
-				flag = true;
-				result = text2;
+				l_Data = new ClaRegistryBase().ReadKey(Registry.LocalMachine, (l_SubKey_SQLServer_Instance = "SOFTWARE\\WOW6432NODE\\Microsoft\\Microsoft SQL Server") + "\\Instance Names\\SQL");
+				l_Is_Wow6432_Node = true;
 			}
-			ArrayList arrayList = new ArrayList
+			ArrayList l_ValueNames_To_Read = new ArrayList
 			{
 				"Version",
 				"PatchLevel",
@@ -104,42 +95,41 @@ namespace CalreVo.Kernel
 				"SqlProgramDir",
 				"SQLDataRoot"
 			};
-			string text3 = "";
-			if (array.GetUpperBound(0) > -1)
+			string l_Return = "";
+			if (l_Data.GetUpperBound(0) > -1)
 			{
-				int upperBound = array.GetUpperBound(0);
-				for (int i = 0; i <= upperBound; i++)
+				int l_LastIndex = l_Data.GetUpperBound(0);
+				for (int i = 0; i <= l_LastIndex; i++)
 				{
-					if (string.Compare(array[i, 0], _SQLServerInstanceRef, true) == 0)
+					if (string.Compare(l_Data[i, 0], _SQLServerInstanceRef, true) == 0)
 					{
-						text3 = "ID Instance";
+						l_Return = "ID Instance";
 						// Without a second column, only the bare "ID Instance" label and the
 						// service line are produced.
-						if (array.GetUpperBound(1) > 0)
+						if (l_Data.GetUpperBound(1) > 0)
 						{
-							text3 = text3.PadRight(19) + ": " + array[i, 1];
-							if (flag)
+							l_Return = l_Return.PadRight(19) + ": " + l_Data[i, 1];
+							if (l_Is_Wow6432_Node)
 							{
-								text3 = text3 + Environment.NewLine + "WOW64 Emulator".PadRight(19) + ": " + flag.ToString();
+								l_Return = l_Return + Environment.NewLine + "WOW64 Emulator".PadRight(19) + ": " + l_Is_Wow6432_Node.ToString();
 							}
-							sub_key = result + "\\" + array[i, 1] + "\\Setup";
-							foreach (string item in arrayList)
+							string l_SubKey = l_SubKey_SQLServer_Instance + "\\" + l_Data[i, 1] + "\\Setup";
+							foreach (string l_ValueName in l_ValueNames_To_Read)
 							{
-								string value = "";
-								string text4 = new ClaRegistryBase().ReadValue(Registry.LocalMachine, sub_key, item, value);
-								if (item == "Version")
+								string l_Value = new ClaRegistryBase().ReadValue(Registry.LocalMachine, l_SubKey, l_ValueName, "");
+								if (l_ValueName == "Version")
 								{
-									text4 = Get_Description_From_Version(text4);
+									l_Value = Get_Description_From_Version(l_Value);
 								}
-								text3 = text3 + Environment.NewLine + item.PadRight(19) + ": " + text4;
+								l_Return = l_Return + Environment.NewLine + l_ValueName.PadRight(19) + ": " + l_Value;
 							}
 						}
-						text3 = text3 + Environment.NewLine + "Service".PadRight(19) + ": " + SystemTools.GetServiceStatus("MSSQL$" + _SQLServerInstanceRef);
+						l_Return = l_Return + Environment.NewLine + "Service".PadRight(19) + ": " + SystemTools.GetServiceStatus("MSSQL$" + _SQLServerInstanceRef);
 						break;
 					}
 				}
 			}
-			return text3;
+			return l_Return;
 		}
 
 		/// <summary>
@@ -152,34 +142,34 @@ namespace CalreVo.Kernel
 			{
 				return "";
 			}
-			string[] array = p_Version.Split('.');
-			string result = "";
-			switch (array[0])
+			string[] l_Split = p_Version.Split('.');
+			string l_Return = "";
+			switch (l_Split[0])
 			{
 			case "9":
-				result = "2005";
+				l_Return = "2005";
 				break;
 			case "10":
-				result = "2008";
+				l_Return = "2008";
 				// A minor version starting with 5 under major 10 is the R2 release.
-				if (array.Length > 1 && array[1].StartsWith("5"))
+				if (l_Split.Length > 1 && l_Split[1].StartsWith("5"))
 				{
-					result += " R2";
+					l_Return += " R2";
 				}
 				break;
 			case "11":
-				result = "2012";
+				l_Return = "2012";
 				break;
 			case "12":
-				result = "2014";
+				l_Return = "2014";
 				break;
 			case "13":
-				result = "2016";
+				l_Return = "2016";
 				break;
 			default:
 				return p_Version;
 			}
-			return result + " (" + p_Version + ")";
+			return l_Return + " (" + p_Version + ")";
 		}
 
 		/// <summary>
@@ -188,18 +178,18 @@ namespace CalreVo.Kernel
 		/// </summary>
 		public static string Controler_Installation()
 		{
-			string text = "";
+			string l_Return = "";
 			try
 			{
-				text = Controle_v2();
-				if (text.Length > 0)
+				l_Return = Controle_v2();
+				if (l_Return.Length > 0)
 				{
-					return text;
+					return l_Return;
 				}
-				text = Controle_v1();
-				if (text.Length > 0)
+				l_Return = Controle_v1();
+				if (l_Return.Length > 0)
 				{
-					return text;
+					return l_Return;
 				}
 			}
 			catch (Exception projectError)
@@ -207,7 +197,7 @@ namespace CalreVo.Kernel
 				ProjectData.SetProjectError(projectError);
 				ProjectData.ClearProjectError();
 			}
-			return text;
+			return l_Return;
 		}
 
 		public static bool ServiceIsRunning()

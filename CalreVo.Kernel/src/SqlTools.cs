@@ -180,8 +180,8 @@ namespace CalreVo.Kernel
 		/// </summary>
 		public static void addLikeStartFilter(ref string p_filtre, string[] p_chaine_recherche, params string[] p_champ)
 		{
-			int num = p_chaine_recherche.GetUpperBound(0);
-			for (int i = 0; i <= num; i++)
+			int l_Dernier = p_chaine_recherche.GetUpperBound(0);
+			for (int i = 0; i <= l_Dernier; i++)
 			{
 				addLikeStartFilter(ref p_filtre, p_chaine_recherche[i], p_champ);
 			}
@@ -189,8 +189,8 @@ namespace CalreVo.Kernel
 
 		public static void addLikeStartFilter(StringBuilder p_filtre, string[] p_chaine_recherche, params string[] p_champ)
 		{
-			int num = p_chaine_recherche.GetUpperBound(0);
-			for (int i = 0; i <= num; i++)
+			int l_Dernier = p_chaine_recherche.GetUpperBound(0);
+			for (int i = 0; i <= l_Dernier; i++)
 			{
 				addLikeStartFilter(p_filtre, p_chaine_recherche[i], p_champ);
 			}
@@ -209,13 +209,13 @@ namespace CalreVo.Kernel
 			p_filtre = p_filtre.TrimStart('(').TrimEnd(')');
 			// The two patterns match the term at the start of the field or at the start of any
 			// later word, e.g. "dup" matches "Dupont" and "Jean Dupont". '*' is the wildcard.
-			string text = " LIKE '" + p_chaine_recherche + "*'";
-			string text2 = " LIKE '* " + p_chaine_recherche + "*'";
-			int num = p_champ.GetUpperBound(0);
-			for (int i = 0; i <= num; i++)
+			string l_Debut = " LIKE '" + p_chaine_recherche + "*'";
+			string l_DebutMot = " LIKE '* " + p_chaine_recherche + "*'";
+			int l_Dernier = p_champ.GetUpperBound(0);
+			for (int i = 0; i <= l_Dernier; i++)
 			{
-				addOr(ref p_filtre, p_champ[i] + text);
-				addOr(ref p_filtre, p_champ[i] + text2);
+				addOr(ref p_filtre, p_champ[i] + l_Debut);
+				addOr(ref p_filtre, p_champ[i] + l_DebutMot);
 			}
 			addParentheses(ref p_filtre);
 		}
@@ -228,21 +228,21 @@ namespace CalreVo.Kernel
 			}
 			p_chaine_recherche = p_chaine_recherche.Replace("'", "''");
 			StringBuilderExtension.VswTrimEnd(StringBuilderExtension.VswTrimStart(p_filtre, '('), ')');
-			string text = " LIKE '" + p_chaine_recherche + "*'";
-			string text2 = " LIKE '* " + p_chaine_recherche + "*'";
-			int num = p_champ.GetUpperBound(0);
-			for (int i = 0; i <= num; i++)
+			string l_Debut = " LIKE '" + p_chaine_recherche + "*'";
+			string l_DebutMot = " LIKE '* " + p_chaine_recherche + "*'";
+			int l_Dernier = p_champ.GetUpperBound(0);
+			for (int i = 0; i <= l_Dernier; i++)
 			{
-				addOr(p_filtre, p_champ[i] + text);
-				addOr(p_filtre, p_champ[i] + text2);
+				addOr(p_filtre, p_champ[i] + l_Debut);
+				addOr(p_filtre, p_champ[i] + l_DebutMot);
 			}
 			addParentheses(p_filtre);
 		}
 
 		public static void addLikeMidFilter(ref string p_filtre, string[] p_chaine_recherche, params string[] p_champ)
 		{
-			int num = p_chaine_recherche.GetUpperBound(0);
-			for (int i = 0; i <= num; i++)
+			int l_Dernier = p_chaine_recherche.GetUpperBound(0);
+			for (int i = 0; i <= l_Dernier; i++)
 			{
 				addLikeMidFilter(ref p_filtre, p_chaine_recherche[i], p_champ);
 			}
@@ -256,13 +256,13 @@ namespace CalreVo.Kernel
 			}
 			p_filtre = p_filtre.TrimStart('(').TrimEnd(')');
 			// The term may appear anywhere in the field.
-			string text = " LIKE '*" + p_chaine_recherche.Replace("'", "''") + "*'";
+			string l_Milieu = " LIKE '*" + p_chaine_recherche.Replace("'", "''") + "*'";
 			checked
 			{
-				int num = p_champ.GetUpperBound(0);
-				for (int i = 0; i <= num; i++)
+				int l_Dernier = p_champ.GetUpperBound(0);
+				for (int i = 0; i <= l_Dernier; i++)
 				{
-					addOr(ref p_filtre, p_champ[i] + text);
+					addOr(ref p_filtre, p_champ[i] + l_Milieu);
 				}
 				addParentheses(ref p_filtre);
 			}
@@ -275,13 +275,13 @@ namespace CalreVo.Kernel
 				return;
 			}
 			StringBuilderExtension.VswTrimEnd(StringBuilderExtension.VswTrimStart(p_filtre, '('), ')');
-			string text = " LIKE '*" + p_chaine_recherche.Replace("'", "''") + "*'";
+			string l_Milieu = " LIKE '*" + p_chaine_recherche.Replace("'", "''") + "*'";
 			checked
 			{
-				int num = p_champ.GetUpperBound(0);
-				for (int i = 0; i <= num; i++)
+				int l_Dernier = p_champ.GetUpperBound(0);
+				for (int i = 0; i <= l_Dernier; i++)
 				{
-					addOr(p_filtre, p_champ[i] + text);
+					addOr(p_filtre, p_champ[i] + l_Milieu);
 				}
 				addParentheses(p_filtre);
 			}
@@ -415,13 +415,13 @@ namespace CalreVo.Kernel
 		public static string ConvertListIdToInClause(System.Collections.Generic.List<int> p_listId)
 		{
 			StringBuilder stringBuilder = new StringBuilder();
-			int num = p_listId.Count - 1;
+			int l_Dernier = p_listId.Count - 1;
 			checked
 			{
-				for (int i = 0; i <= num; i++)
+				for (int i = 0; i <= l_Dernier; i++)
 				{
 					stringBuilder.Append(Conversions.ToString(p_listId[i]));
-					if (i != num)
+					if (i != l_Dernier)
 					{
 						stringBuilder.Append(",");
 					}

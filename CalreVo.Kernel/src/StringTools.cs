@@ -717,21 +717,21 @@ namespace CalreVo.Kernel
             {
                 return p_PlainText;
             }
-            string text;
+            string l_RTF_Text;
             try
             {
                 System.Windows.Forms.RichTextBox l_rtb = new System.Windows.Forms.RichTextBox()
                 {
                     Text = p_PlainText
                 };
-                text = l_rtb.Rtf;
+                l_RTF_Text = l_rtb.Rtf;
                 l_rtb.Dispose();
             }
             catch
             {
-                text = p_PlainText;
+                l_RTF_Text = p_PlainText;
             }
-            return text;
+            return l_RTF_Text;
         }
 
         /// <summary>

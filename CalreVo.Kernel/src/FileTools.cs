@@ -191,7 +191,7 @@ namespace CalreVo.Kernel
                 // inside the main character list.
                 if (Operators.LikeString(strTemp, "[A-Z]", CompareMethod.Binary) || Operators.LikeString(strTemp, "[a-z]", CompareMethod.Binary) || Operators.LikeString(strTemp, "[0-9]", CompareMethod.Binary) || Operators.LikeString(strTemp, "[ '!#$%&()+,;=@{}~`._-]", CompareMethod.Binary) || Operators.LikeString(strTemp, "[[]", CompareMethod.Binary) || Operators.LikeString(strTemp, "[]]", CompareMethod.Binary) || Operators.LikeString(strTemp, "[àâäéèêëïîôöùûü]", CompareMethod.Binary))
                 {
-                    strResult += Conversions.ToString(strTemp);
+                    strResult += strTemp;
                 }
                 else
                 {

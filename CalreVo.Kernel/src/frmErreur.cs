@@ -302,14 +302,6 @@ namespace CalreVo.Kernel
 			// Infos sur l'environnement 
 			var oEnvInfos = new claEnvInfos();
 
-			// Lecture des paramètres globaux 
-			if (string.IsNullOrEmpty(_SupportEmail))
-			{
-				// Read only when no support address was given, so a value set through SupportEmail
-				// takes precedence over the file.
-				f_Lire_Kernel_dat();
-			}
-
 			// Corps de l'email 
 			oEnvInfos.Construire_Infos_Erreur(_AppName, _Version, _Exception, "");
 
@@ -420,12 +412,6 @@ namespace CalreVo.Kernel
 				l_Body += Constants.vbCrLf + Constants.vbCrLf + oEnvInfos.InfosText;
 			}
 
-			// Lecture des paramètres globaux 
-			if (string.IsNullOrEmpty(_SupportEmail))
-			{
-				f_Lire_Kernel_dat();
-			}
-
 			// Adresse du mainteneur
 			oMapi.AddRecipientTo(_SupportEmail);
 			// Adresse de l'utilisateur
@@ -472,6 +458,14 @@ namespace CalreVo.Kernel
 
 		private void btn_Envoyer_Click(object sender, EventArgs e)
 		{
+			// Lecture des paramètres globaux 
+			if (string.IsNullOrEmpty(_SupportEmail))
+			{
+				// Read only when no support address was given, so a value set through SupportEmail
+				// takes precedence over the file. Both routes send to this address.
+				f_Lire_Kernel_dat();
+			}
+
 			// Création de l'email de remonte d'erreur
 			if (_SmtpServer.Trim().Length > 4)
 			{

@@ -99,18 +99,24 @@ Public Class claBag
         If _Warning_Ouverture.Length > 0 Then _oJournal.AjouterWarning(_Warning_Ouverture)
     End Sub
     Public Sub Journal_AjouterInfo(ByVal p_msg As String)
-        ' Purges at most once a day, and only when an info message is logged.
-        If Date.Compare(Now(), _Date_Purge_Journal) > 0 Then
-            _oJournal.PurgerJournal(3000)
-            _Date_Purge_Journal = Now.AddDays(1)
-        End If
         _oSemaphore_Journal.WaitOne()
-        _oJournal.AjouterInfo(p_msg)
-        _oSemaphore_Journal.Release()
+        Try
+            ' Purges at most once a day, and only when an info message is logged.
+            If Date.Compare(Now(), _Date_Purge_Journal) > 0 Then
+                _oJournal.PurgerJournal(3000)
+                _Date_Purge_Journal = Now.AddDays(1)
+            End If
+            _oJournal.AjouterInfo(p_msg)
+        Finally
+            _oSemaphore_Journal.Release()
+        End Try
     End Sub
     Public Sub Journal_AjouterWarning(ByVal p_msg As String)
         _oSemaphore_Journal.WaitOne()
-        _oJournal.AjouterWarning(p_msg)
-        _oSemaphore_Journal.Release()
+        Try
+            _oJournal.AjouterWarning(p_msg)
+        Finally
+            _oSemaphore_Journal.Release()
+        End Try
     End Sub
 End Class

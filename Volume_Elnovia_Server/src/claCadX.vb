@@ -21,6 +21,7 @@ Public Class claCadX
     Private _Path_Dico_ARD As String = ""
     Private _Path_Dico_MFG As String = ""
     Private _Date_Fichier_Dico As Date = Nothing
+    Private _Date_Fichier_Dico_MFG As Date = Nothing
 
     Private _RowConfig As dsConfigElnovia0.CONFIG_ELNOVIARow
     Private _EtudeElnovia As claEtudeElnovia = New claEtudeElnovia
@@ -512,8 +513,8 @@ Public Class claCadX
         Dim v_Surface_Brute As Integer
         Dim v_surface As Integer
         Dim v_surfacereelle As Integer
-        Dim v_TauxSurface As Integer = 0
-        Dim v_TauxSurfaceReelle As Integer = 0
+        Dim v_TauxSurface As Double = 0.0
+        Dim v_TauxSurfaceReelle As Double = 0.0
         Dim v_Gutterx As Double = 0.0
         Dim v_Guttery As Double = 0.0
 
@@ -1139,7 +1140,7 @@ Public Class claCadX
             ' root.
             p_Design_Path = v_Design_Path
 
-            If v_Design_Path.Length > 0 AndAlso IO.File.Exists(IO.Path.Combine(v_Design_Path, v_Design_Name)) Then
+            If v_Design_Path.Length > 0 AndAlso IO.File.Exists(IO.Path.Combine(v_Design_Path, v_Design_Name)) AndAlso Chemin_Dans_Repertoire(v_Design_Path, IO.Path.Combine(v_Design_Path, v_Design_Name)) Then
 
                 p_Design_Name = v_Design_Name
                 v_Found = True
@@ -1171,9 +1172,9 @@ Public Class claCadX
                     End If
 
                     If v_Design_Path.Length > 0 AndAlso IO.File.Exists(IO.Path.Combine(v_Design_Path, v_Design_Name)) Then
-                        ' Keyed by file name, mapping to the directory. Add throws
-                        ' ArgumentException when two references in the file name the same design.
-                        _ARD_Files.Add(v_Design_Name, v_Design_Path)
+                        ' Keyed by file name, mapping to the directory. When two references in
+                        ' the file name the same design, the last directory is kept.
+                        _ARD_Files(v_Design_Name) = v_Design_Path
                     End If
 
 
@@ -1310,12 +1311,12 @@ Public Class claCadX
         If IO.File.Exists(p_FilePath_XML) Then
 
             v_FI_XML = New IO.FileInfo(p_FilePath_XML)
-            v_Date_Fichier = v_FI_XML.CreationTime
+            v_Date_Fichier = v_FI_XML.LastWriteTime
 
-            ' A forced reload after a missed lookup happens only when the index file's creation
-            ' time differs from the stored one. A file rewritten without a new creation time is
-            ' not reread.
-            If (Not p_Reload) OrElse (p_Reload AndAlso v_Date_Fichier <> _Date_Fichier_Dico) Then
+            ' A forced reload after a missed lookup happens only when the index file's last write
+            ' time differs from the one stored for its cache. A file not rewritten since the last
+            ' load is not reread.
+            If (Not p_Reload) OrElse (p_Reload AndAlso v_Date_Fichier <> If(IO.Path.GetExtension(p_Design_Name).ToUpper = ".ARD", _Date_Fichier_Dico, _Date_Fichier_Dico_MFG)) Then
 
                 v_Data = New CalreVo.Kernel.claXmlIniManager
                 Try
@@ -1348,10 +1349,12 @@ Public Class claCadX
                     End Try
 
                 End If
-                ' One date serves both caches. It holds the creation time of whichever index was
-                ' loaded last, so a forced reload of the other cache compares against that file's
-                ' date.
-                _Date_Fichier_Dico = v_Date_Fichier
+                ' Each cache keeps the last write time of the index it loaded.
+                If IO.Path.GetExtension(p_Design_Name).ToUpper = ".ARD" Then
+                    _Date_Fichier_Dico = v_Date_Fichier
+                Else
+                    _Date_Fichier_Dico_MFG = v_Date_Fichier
+                End If
 
                 ' Purge mémoire pour index. Car déjà chargé dans le dictionnaire
                 v_Data = Nothing
@@ -1372,14 +1375,16 @@ Public Class claCadX
         Dim v_Found As Boolean = False
 
         ' The exact location is checked first, which avoids the tree walk.
-        If Not IO.File.Exists(IO.Path.Combine(p_Design_Path, p_Design_Name)) Then
+        If Not (IO.File.Exists(IO.Path.Combine(p_Design_Path, p_Design_Name)) AndAlso Chemin_Dans_Repertoire(p_Design_Path, IO.Path.Combine(p_Design_Path, p_Design_Name))) Then
 
             Try
                 ' The name is used as a search pattern, so "*" or "?" in it match other files.
-                ' GetFiles lists the whole tree before the first match is taken, and the order is
-                ' not defined when several subfolders hold the name. Any exception, such as an
-                ' empty or missing root or a denied folder, counts as not found.
-                Dim v_Files = IO.Directory.GetFiles(p_Design_Path, p_Design_Name, IO.SearchOption.AllDirectories)
+                ' The whole tree is listed before the first match is taken, and the order is
+                ' not defined when several subfolders hold the name. A denied folder is skipped, and
+                ' so is a match that ".." puts outside the folder searched; any other exception,
+                ' such as an empty or missing root, counts as not found.
+                Dim v_Files As New List(Of String)
+                Lister_Fichiers(p_Design_Path, p_Design_Name, v_Files)
                 For Each v_File As String In v_Files
                     p_Design_Path = IO.Path.GetDirectoryName(v_File)
                     v_Found = True
@@ -1401,6 +1406,16 @@ Public Class claCadX
         Return v_Found
 
     End Function
+
+    Private Sub Lister_Fichiers(ByVal p_Repertoire As String, ByVal p_Nom As String, ByVal p_Liste As List(Of String))
+        Try
+            p_Liste.AddRange(IO.Directory.GetFiles(p_Repertoire, p_Nom, IO.SearchOption.TopDirectoryOnly).Where(Function(v_Fichier) Chemin_Dans_Repertoire(p_Repertoire, v_Fichier)))
+            For Each v_Sous_Repertoire As String In IO.Directory.GetDirectories(p_Repertoire)
+                Lister_Fichiers(v_Sous_Repertoire, p_Nom, p_Liste)
+            Next
+        Catch ex As UnauthorizedAccessException
+        End Try
+    End Sub
     '----------------------------------------------------------------------------------------
     ' Etude_Rechercher_Sans_Extension
     ' Paramètres : Chemin du fichier à rechercher

@@ -161,6 +161,8 @@ Public Class ProtocoleTests
         Dim l_Data = Lire_Layout("ETUDE.MFG.xml")
         Assert.Equal("MFG", l_Data("design_type"))
         Assert.Equal("DEV00002", l_Data("standard.devis"))
+        ' (800 x 1200 - 480000) / (800 x 1200)
+        Assert.Equal(CStr(0.5), l_Data("taux_dechet_article"))
         Dim l_Reference = Lire_Layout("ETUDE.MFG.xml", "design_data", "1")
         Assert.Equal("REF1.ARD", l_Reference("design_ard_file_name"))
         Assert.Equal(Path.Combine(_Service.Config, "designs", "refs"), l_Reference("design_ard_path"))

@@ -136,6 +136,12 @@ Public Class claProtocoleServeurElnovia
 
         '-----------[ Code Demande ] -----------------------
         'Déterminer la demande de l'utilisateur
+        If p_Dialogue.Demande_Client.Length < 3 Then
+            _msg = _oLocal.GetText(Asy.IdRes, "_#0000", "Erreur protocole : Chaîne incomplète (%1)", p_Dialogue.Demande_Client)
+            p_Dialogue.Reponse_Serveur = "ERROR_616 (" & _oBag.f_ASCII_To_ANSI(_msg) & ")"
+            p_Dialogue.Message_Console = "[616] " & _msg
+            Exit Sub
+        End If
         p_Dialogue.Code_Demande = p_Dialogue.Demande_Client.Substring(0, 3)
         p_Dialogue.Demande_Client = p_Dialogue.Demande_Client.Substring(3)
 
@@ -520,6 +526,12 @@ Public Class claProtocoleServeurElnovia
 
         '{L'utilisateur demande l'ouverture avec cotations}
         If _pjElnoviaCAD.Cotations Then
+            If p_dialogue.Demande_Client.Length < 6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 Then
+                _msg = _oLocal.GetText(Asy.IdRes, "_#0000", "Ouverture d'une étude Elnovia impossible : Demande incomplète (%1)", p_dialogue.Demande_Client)
+                p_dialogue.Reponse_Serveur = "ERROR_1005 (" & _oBag.f_ASCII_To_ANSI(_msg) & ")"
+                p_dialogue.Message_Console = "[1005] " & _msg
+                Exit Sub
+            End If
             _pjElnoviaCAD.Devis = p_dialogue.Demande_Client.Substring(6, 8)
             _pjElnoviaCAD.Sous_Devis = Val(p_dialogue.Demande_Client.Substring(6 + 8, 3))
             _pjElnoviaCAD.Entite = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3, 3))
@@ -527,6 +539,12 @@ Public Class claProtocoleServeurElnovia
             _pjElnoviaCAD.Largeur = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8, 8))
             _pjElnoviaCAD.Hauteur = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8, 8))
             _ctSize = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8, 2))
+            If p_dialogue.Demande_Client.Length < 6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 + _ctSize Then
+                _msg = _oLocal.GetText(Asy.IdRes, "_#0000", "Ouverture d'une étude Elnovia impossible : Demande incomplète (%1)", p_dialogue.Demande_Client)
+                p_dialogue.Reponse_Serveur = "ERROR_1005 (" & _oBag.f_ASCII_To_ANSI(_msg) & ")"
+                p_dialogue.Message_Console = "[1005] " & _msg
+                Exit Sub
+            End If
 
             _pjElnoviaCAD.Qualite = p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8 + 2, _ctSize)
             _pjElnoviaCAD.Name = p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 + _ctSize)
@@ -647,9 +665,9 @@ Public Class claProtocoleServeurElnovia
                 For Each _Ligne As KeyValuePair(Of String, String) In p_Dialogue.Path_Image_Voluedit
                     f_Console_Ecrire_Trace(claServeurElnovia._ct_Msg_TreadDiffere & "Début Transformation PNG->BMP de : " & _Ligne.Key)
                     Try
-                        Dim bmp As New Bitmap(_Ligne.Key)
-                        bmp.Save(_Ligne.Value, System.Drawing.Imaging.ImageFormat.Bmp)
-                        bmp.Dispose()
+                        Using bmp As New Bitmap(_Ligne.Key)
+                            bmp.Save(_Ligne.Value, System.Drawing.Imaging.ImageFormat.Bmp)
+                        End Using
 
                         'Le PNG est devenu un BMP :  on efface l'image temporaire
                         If Not claGlobalInfo.ModeSimulation Then

@@ -415,15 +415,17 @@ Public Class claProtocoleServeurElnovia
             'Envoyer les messages d'activités
             If _oServeurElnovia.Queue_Messages.Count > 0 Then
                 _List = ""
-                For Each _Ligne_Msg In _oServeurElnovia.Queue_Messages
-                    If _Ligne_Msg.Substring(1).StartsWith(_Date_J & " ") Then
-                        _Ligne_Msg = _Ligne_Msg.Replace(_Date_J & " ", "@")
-                    ElseIf _Ligne_Msg.Substring(1).StartsWith(_Date_dJ & " ") Then
-                        _Ligne_Msg = _Ligne_Msg.Replace(_Date_dJ & " ", "&")
-                    End If
+                SyncLock _oServeurElnovia.Queue_Messages.SyncRoot
+                    For Each _Ligne_Msg In _oServeurElnovia.Queue_Messages
+                        If _Ligne_Msg.Substring(1).StartsWith(_Date_J & " ") Then
+                            _Ligne_Msg = _Ligne_Msg.Replace(_Date_J & " ", "@")
+                        ElseIf _Ligne_Msg.Substring(1).StartsWith(_Date_dJ & " ") Then
+                            _Ligne_Msg = _Ligne_Msg.Replace(_Date_dJ & " ", "&")
+                        End If
 
-                    _List = ";" & _Ligne_Msg & _List
-                Next
+                        _List = ";" & _Ligne_Msg & _List
+                    Next
+                End SyncLock
                 p_dialogue.Reponse_Serveur += (_List).Substring(1)
                 If p_dialogue.Reponse_Serveur.Length > (_ctBufferSize - 2) Then
                     p_dialogue.Reponse_Serveur = p_dialogue.Reponse_Serveur.Substring(0, (_ctBufferSize - 2))

@@ -615,12 +615,14 @@ Public Class claServeurElnovia
     Private Sub f_Console_Ecrire_Fenetre(ByVal p_Message_Console As String, ByVal p_Niveau_Message As String)
         '' heure de debut de traitement
         Dim ldt_heure_traitement As DateTime = Now
-        '' gérer la file de messages
-        If _File_Messages.Count >= 100 Then _File_Messages.Dequeue() '' supprimer le premier element si la file a 100 elements 
         '' convertir le message d'ASCII en ANSI
         p_Message_Console = _oBag.f_ASCII_To_ANSI(p_Message_Console)
-        '' ajout à la console de l'information
-        _File_Messages.Enqueue(p_Niveau_Message & ldt_heure_traitement.ToShortDateString & " " & ldt_heure_traitement.ToShortTimeString & ">" & p_Message_Console)
+        SyncLock _File_Messages.SyncRoot
+            '' gérer la file de messages
+            If _File_Messages.Count >= 100 Then _File_Messages.Dequeue() '' supprimer le premier element si la file a 100 elements 
+            '' ajout à la console de l'information
+            _File_Messages.Enqueue(p_Niveau_Message & ldt_heure_traitement.ToShortDateString & " " & ldt_heure_traitement.ToShortTimeString & ">" & p_Message_Console)
+        End SyncLock
     End Sub
 #End Region
 

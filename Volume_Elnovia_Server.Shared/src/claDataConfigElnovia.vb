@@ -382,8 +382,8 @@ Public Class claDataConfigElnovia
     End Sub
 
     ''' <summary>
-    ''' Any error is ignored, including a missing file, so the caller cannot tell whether the file
-    ''' was deleted.
+    ''' An error is ignored only when the file is not there afterwards, such as a missing file.
+    ''' Any other error is raised to the caller.
     ''' </summary>
     Public Sub Delete_Fichier(ByVal p_Row As dsConfigElnovia0.CONFIG_ELNOVIARow)
 
@@ -391,7 +391,7 @@ Public Class claDataConfigElnovia
 
         Try
             My.Computer.FileSystem.DeleteFile(NomFichier)
-        Catch
+        Catch When Not My.Computer.FileSystem.FileExists(NomFichier)
         End Try
 
     End Sub

@@ -171,10 +171,13 @@ Public Class claProtocoleClientElnovia
 				p_Msg_Erreur = _oLocal.GetText(_IdRes, "_#0000", "Serveur fermé, veuillez contacter votre administrateur - (Erreur %1)", strErr)
 				bolErr = True
 			Case Else
-				strErr = p_Reponse_Serveur.Substring(_Erreur.Length, 4)
+				strErr = Mid(p_Reponse_Serveur, _Erreur.Length + 1, 4)
 				Select Case strErr
 					Case "1006"
 						p_Msg_Erreur = _oLocal.GetText(_IdRes, "_#0000", "L'étude Elnovia n'a pas pu être trouvée dans le répertoire paramétré (Erreur %1)", strErr)
+						bolErr = True
+					Case Else
+						p_Msg_Erreur = _oLocal.GetText(_IdRes, "_#0000", "Veuillez contacter votre administrateur - Erreur Protocole %1", strErr)
 						bolErr = True
 				End Select
 		End Select

@@ -49,7 +49,7 @@ Public Class MonitorTests
             Dim l_Client = Enregistrer_Client("POSTE_R")
             ' Its GUID from another workstation is refused: an error line of the service.
             Using l_Encore As New ClientElnovia(_Service.Port) With {.Poste = "POSTE_R2", .Id_GUID = l_Client.Id_GUID}
-                Assert.StartsWith("ERROR_1021", l_Encore.Demande("0303001"))
+                Assert.Contains(";ERROR_1021", l_Encore.Demande("0303001"))
             End Using
             Membre(l_Frm, "btn_Rafraichir").PerformClick()
             Dim l_Lignes = Lignes(l_Frm)

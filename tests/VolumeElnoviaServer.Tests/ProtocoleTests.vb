@@ -73,7 +73,7 @@ Public Class ProtocoleTests
             Assert.Equal("", l_Client.Demande("0303001"))
             Assert.Equal(l_Avant + 1, Nb_Clients(l_Client))
             l_Client.Poste &= "B"
-            Assert.StartsWith("ERROR_1021", l_Client.Demande("0303001"))
+            Assert.Contains(";ERROR_1021", l_Client.Demande("0303001"))
         End Using
     End Sub
 
@@ -182,15 +182,15 @@ Public Class ProtocoleTests
             Assert.StartsWith("ERROR_602", l_Client.Envoyer_Brut("030abc04000"))
             Assert.StartsWith("ERROR_603", l_Client.Envoyer_Brut("030abc03999"))
             Assert.StartsWith("ERROR_617", l_Client.Envoyer_Brut("03abcd" & "pas du base64!"))
-            Assert.StartsWith("ERROR_1005", l_Client.Demande("0303020" & "01"))
-            Assert.StartsWith("ERROR_1005", l_Client.Demande("0303020" & "011" & "001" & "DEV00001"))
-            Assert.StartsWith("ERROR_1005", l_Client.Demande("0303020" & "011" & "001" & "DEV00001" & "002" & "001" &
-                                                             "00300.50" & "00200.00" & "00100.00" & "03DC"))
-            Assert.StartsWith("ERROR_1001", l_Client.Demande("0303020" & "010" & "009" & "BOITE"))
+            Assert.Contains(";ERROR_1005", l_Client.Demande("0303020" & "01"))
+            Assert.Contains(";ERROR_1005", l_Client.Demande("0303020" & "011" & "001" & "DEV00001"))
+            Assert.Contains(";ERROR_1005", l_Client.Demande("0303020" & "011" & "001" & "DEV00001" & "002" & "001" &
+                                                           "00300.50" & "00200.00" & "00100.00" & "03DC"))
+            Assert.Contains(";ERROR_1001", l_Client.Demande("0303020" & "010" & "009" & "BOITE"))
             Dim l_Reponse = l_Client.Demande("0303020" & "010" & "001" & "ABSENT")
             Assert.StartsWith("?", l_Reponse)
             Assert.Contains("ERROR_1006", l_Reponse)
-            Assert.StartsWith("ERROR_1012", l_Client.Demande("0303020" & "000" & "001" & "ABSENT"))
+            Assert.Contains(";ERROR_1012", l_Client.Demande("0303020" & "000" & "001" & "ABSENT"))
         End Using
     End Sub
 

@@ -134,8 +134,8 @@ Friend Class ClientElnovia
     End Sub
 
     ''' <summary>
-    ''' As frmMain.Service_Envoi_Demande_Client: the answer's payload when it is OK, the raw answer when
-    ''' it is an error the protocol class has no text for, else "?" + that text.
+    ''' As frmMain.Service_Envoi_Demande_Client: the answer's payload when it is OK, else "?" + the
+    ''' protocol class's text, then ";" and the raw answer when the server sent one.
     ''' </summary>
     Public Function Demande(p_Type_Demande As String) As String
         Dim l_Protocole As New claProtocoleClientElnovia(New ClaLocalisation(), 0)

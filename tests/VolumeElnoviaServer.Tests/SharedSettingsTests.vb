@@ -93,6 +93,10 @@ Public Class SharedSettingsTests
         reponse = "ERROR_1006 (absent)"
         Assert.True(oProtocole.Gestion_Reponse_Serveur(reponse, msg, reconnexion, saisir))
         Assert.Contains("1006", msg)
+
+        reponse = "ERROR_619"
+        Assert.True(oProtocole.Gestion_Reponse_Serveur(reponse, msg, reconnexion, saisir))
+        Assert.Contains("619", msg)
     End Sub
 
 End Class

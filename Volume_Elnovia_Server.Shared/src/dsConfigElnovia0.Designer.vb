@@ -1155,6 +1155,7 @@ Public Class dsConfigElnovia0
 
             row.ARD_SEARCH = False
             row.ARD_ROOT_DIRECTORY = ""
+            row.REVISION_SEARCH = ""
 
             row.XMLDATA_DIRECTORY = ""
             row.IMAGE_DIRECTORY = ""
@@ -1164,6 +1165,7 @@ Public Class dsConfigElnovia0
             row.VOLUEDIT_DIRECTORY = ""
             row.VOLUEDIT_WIDTH = 0
 
+            row.OVERLAYS = 0
             row.CUSTOM_FIELDS = 0
 
             Return row

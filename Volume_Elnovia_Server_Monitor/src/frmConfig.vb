@@ -74,6 +74,7 @@ Public Class frmConfig
             ' Validation failures cancel the close, so the dialog stays open until the input
             ' passes or the user cancels.
             If Formulaire_Saisie_Enregistrer(Not _Btn_OK_clic) Then
+                _SaisieEnregistree = True
                 Me.DialogResult = IIf(_SaisieEnregistree, DialogResult.OK, DialogResult.Cancel)
             Else
                 'Des erreurs de saisie ont empêché l'enregistrement : on reset le clic OK
@@ -288,31 +289,33 @@ Public Class frmConfig
     ' Si oui: retourne le chemin UNC (de la forme "\\Serveur\Repertoire")
     '------------------------------------------------------------------------------------------------------------
     Private Function Chemin_Reseau_Mappe(ByVal p_RepertoireMappe As String, ByRef p_RepertoireUNC As String) As Boolean
-        Dim oSearcher As New System.Management.ManagementObjectSearcher("SELECT * FROM Win32_MappedLogicalDisk")
-        Dim CollMappe As System.Management.ManagementObjectCollection = oSearcher.Get
-        Dim ItemMappe As System.Management.ManagementObject
-        Dim vDisqueMappe As String = ""
-        Dim vCheminMappe As String = ""
-        Chemin_Reseau_Mappe = False
-        ' GetPathRoot("z:\Conf") is "z:\". The first two characters, uppercased, give "Z:", the
-        ' form matched against Win32_MappedLogicalDisk.Name. A path without a root gives an empty
-        ' string, and Substring then throws.
-        vDisqueMappe = System.IO.Path.GetPathRoot(p_RepertoireMappe).Substring(0, 2).ToUpper
-        ' Everything after the drive letter is kept and appended to the share. For example, Z:
-        ' mapped to \\Srv\Partage turns "Z:\Conf" into "\\Srv\Partage\Conf".
-        vCheminMappe = p_RepertoireMappe.Substring(2)
-        For Each ItemMappe In CollMappe
-            If ItemMappe("Name") = vDisqueMappe Then
-                ' Returning True with Nothing tells the caller the drive was found but cannot be
-                ' converted.
-                If ItemMappe("ProviderName") Is Nothing Then
-                    p_RepertoireUNC = Nothing  'Répertoire demandé (de la forme X:\Repertoire) mais correspondant à un chemin UNC incorrect (pas de ":")
-                Else
-                    p_RepertoireUNC = ItemMappe("ProviderName") & vCheminMappe
-                End If
-                Return True
-            End If
-        Next
+        Using oSearcher As New System.Management.ManagementObjectSearcher("SELECT * FROM Win32_MappedLogicalDisk")
+            Using CollMappe As System.Management.ManagementObjectCollection = oSearcher.Get
+                Dim ItemMappe As System.Management.ManagementObject
+                Dim vDisqueMappe As String = ""
+                Dim vCheminMappe As String = ""
+                Chemin_Reseau_Mappe = False
+                ' GetPathRoot("z:\Conf") is "z:\". The first two characters, uppercased, give "Z:", the
+                ' form matched against Win32_MappedLogicalDisk.Name. A path without a root gives an empty
+                ' string, and Substring then throws.
+                vDisqueMappe = System.IO.Path.GetPathRoot(p_RepertoireMappe).Substring(0, 2).ToUpper
+                ' Everything after the drive letter is kept and appended to the share. For example, Z:
+                ' mapped to \\Srv\Partage turns "Z:\Conf" into "\\Srv\Partage\Conf".
+                vCheminMappe = p_RepertoireMappe.Substring(2)
+                For Each ItemMappe In CollMappe
+                    If ItemMappe("Name") = vDisqueMappe Then
+                        ' Returning True with Nothing tells the caller the drive was found but cannot be
+                        ' converted.
+                        If ItemMappe("ProviderName") Is Nothing Then
+                            p_RepertoireUNC = Nothing  'Répertoire demandé (de la forme X:\Repertoire) mais correspondant à un chemin UNC incorrect (pas de ":")
+                        Else
+                            p_RepertoireUNC = ItemMappe("ProviderName") & vCheminMappe
+                        End If
+                        Return True
+                    End If
+                Next
+            End Using
+        End Using
     End Function
 
 End Class

@@ -96,7 +96,9 @@ Public Class frmConnexions
         _Derniere_Chaine_Connexions = _Chaine_Connexions_Compactee
         lvw_Connexions.Items.Clear()
         If _tabItems.GetUpperBound(0) > -1 Then
-            lvw_Connexions.Items.AddRange(_tabItems)
+            For i As Integer = 0 To _Idx_tabItems
+                lvw_Connexions.Items.Add(_tabItems(i))
+            Next
         End If
 
 

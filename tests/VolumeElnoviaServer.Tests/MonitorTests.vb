@@ -165,6 +165,12 @@ Public Class MonitorTests
             Assert.Equal(l_Postes().OrderBy(Function(p) p, StringComparer.CurrentCulture), l_Postes())
             Declencher(l_Liste, "OnColumnClick", New ColumnClickEventArgs(0))
             Assert.Equal(l_Postes().OrderByDescending(Function(p) p, StringComparer.CurrentCulture), l_Postes())
+
+            ' Fewer rows than licences: the rows alone are listed.
+            Appeler(l_Connexions, "Afficher_Infos", "2;0;0;" & (l_Nb + 1) & ";0")
+            Appeler(l_Connexions, "Ajouter_Connexion", "POSTE_C;user1;2;0;01/01/2026 10:00;01/01/2026 10:00")
+            Appeler(l_Connexions, "Afficher_Connexions")
+            Assert.Equal("POSTE_C", l_Liste.Items.Cast(Of ListViewItem).Single().Text)
         Finally
             Fermer_Moniteur(l_Frm)
         End Try

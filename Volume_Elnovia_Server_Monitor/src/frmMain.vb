@@ -1336,7 +1336,7 @@ Public Class frmMain
 
         ' Afficher les messages
         '---------------------
-        Dim oMessageSystem As EventLog
+        Dim oMessageSystem As EventLog = Nothing
         Dim oEntry As EventLogEntry
         Dim oLVI As ListViewItem = Nothing
 
@@ -1406,6 +1406,8 @@ Public Class frmMain
             oLVI.Text = ex.ToString
             Me.lvw_Messages.Items.Add(oLVI)
 
+        Finally
+            If oMessageSystem IsNot Nothing Then oMessageSystem.Dispose()
         End Try
 
         ' Reactivation de l'affichage

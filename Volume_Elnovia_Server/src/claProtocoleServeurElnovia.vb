@@ -136,6 +136,12 @@ Public Class claProtocoleServeurElnovia
 
         '-----------[ Code Demande ] -----------------------
         'Déterminer la demande de l'utilisateur
+        If p_Dialogue.Demande_Client.Length < 3 Then
+            _msg = _oLocal.GetText(Asy.IdRes, "_#0000", "Erreur protocole : Chaîne incomplète (%1)", p_Dialogue.Demande_Client)
+            p_Dialogue.Reponse_Serveur = "ERROR_616 (" & _oBag.f_ASCII_To_ANSI(_msg) & ")"
+            p_Dialogue.Message_Console = "[616] " & _msg
+            Exit Sub
+        End If
         p_Dialogue.Code_Demande = p_Dialogue.Demande_Client.Substring(0, 3)
         p_Dialogue.Demande_Client = p_Dialogue.Demande_Client.Substring(3)
 
@@ -409,15 +415,17 @@ Public Class claProtocoleServeurElnovia
             'Envoyer les messages d'activités
             If _oServeurElnovia.Queue_Messages.Count > 0 Then
                 _List = ""
-                For Each _Ligne_Msg In _oServeurElnovia.Queue_Messages
-                    If _Ligne_Msg.Substring(1).StartsWith(_Date_J & " ") Then
-                        _Ligne_Msg = _Ligne_Msg.Replace(_Date_J & " ", "@")
-                    ElseIf _Ligne_Msg.Substring(1).StartsWith(_Date_dJ & " ") Then
-                        _Ligne_Msg = _Ligne_Msg.Replace(_Date_dJ & " ", "&")
-                    End If
+                SyncLock _oServeurElnovia.Queue_Messages.SyncRoot
+                    For Each _Ligne_Msg In _oServeurElnovia.Queue_Messages
+                        If _Ligne_Msg.Substring(1).StartsWith(_Date_J & " ") Then
+                            _Ligne_Msg = _Ligne_Msg.Replace(_Date_J & " ", "@")
+                        ElseIf _Ligne_Msg.Substring(1).StartsWith(_Date_dJ & " ") Then
+                            _Ligne_Msg = _Ligne_Msg.Replace(_Date_dJ & " ", "&")
+                        End If
 
-                    _List = ";" & _Ligne_Msg & _List
-                Next
+                        _List = ";" & _Ligne_Msg & _List
+                    Next
+                End SyncLock
                 p_dialogue.Reponse_Serveur += (_List).Substring(1)
                 If p_dialogue.Reponse_Serveur.Length > (_ctBufferSize - 2) Then
                     p_dialogue.Reponse_Serveur = p_dialogue.Reponse_Serveur.Substring(0, (_ctBufferSize - 2))
@@ -520,6 +528,12 @@ Public Class claProtocoleServeurElnovia
 
         '{L'utilisateur demande l'ouverture avec cotations}
         If _pjElnoviaCAD.Cotations Then
+            If p_dialogue.Demande_Client.Length < 6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 Then
+                _msg = _oLocal.GetText(Asy.IdRes, "_#0000", "Ouverture d'une étude Elnovia impossible : Demande incomplète (%1)", p_dialogue.Demande_Client)
+                p_dialogue.Reponse_Serveur = "ERROR_1005 (" & _oBag.f_ASCII_To_ANSI(_msg) & ")"
+                p_dialogue.Message_Console = "[1005] " & _msg
+                Exit Sub
+            End If
             _pjElnoviaCAD.Devis = p_dialogue.Demande_Client.Substring(6, 8)
             _pjElnoviaCAD.Sous_Devis = Val(p_dialogue.Demande_Client.Substring(6 + 8, 3))
             _pjElnoviaCAD.Entite = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3, 3))
@@ -527,6 +541,12 @@ Public Class claProtocoleServeurElnovia
             _pjElnoviaCAD.Largeur = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8, 8))
             _pjElnoviaCAD.Hauteur = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8, 8))
             _ctSize = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8, 2))
+            If p_dialogue.Demande_Client.Length < 6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 + _ctSize Then
+                _msg = _oLocal.GetText(Asy.IdRes, "_#0000", "Ouverture d'une étude Elnovia impossible : Demande incomplète (%1)", p_dialogue.Demande_Client)
+                p_dialogue.Reponse_Serveur = "ERROR_1005 (" & _oBag.f_ASCII_To_ANSI(_msg) & ")"
+                p_dialogue.Message_Console = "[1005] " & _msg
+                Exit Sub
+            End If
 
             _pjElnoviaCAD.Qualite = p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8 + 2, _ctSize)
             _pjElnoviaCAD.Name = p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 + _ctSize)
@@ -647,9 +667,9 @@ Public Class claProtocoleServeurElnovia
                 For Each _Ligne As KeyValuePair(Of String, String) In p_Dialogue.Path_Image_Voluedit
                     f_Console_Ecrire_Trace(claServeurElnovia._ct_Msg_TreadDiffere & "Début Transformation PNG->BMP de : " & _Ligne.Key)
                     Try
-                        Dim bmp As New Bitmap(_Ligne.Key)
-                        bmp.Save(_Ligne.Value, System.Drawing.Imaging.ImageFormat.Bmp)
-                        bmp.Dispose()
+                        Using bmp As New Bitmap(_Ligne.Key)
+                            bmp.Save(_Ligne.Value, System.Drawing.Imaging.ImageFormat.Bmp)
+                        End Using
 
                         'Le PNG est devenu un BMP :  on efface l'image temporaire
                         If Not claGlobalInfo.ModeSimulation Then

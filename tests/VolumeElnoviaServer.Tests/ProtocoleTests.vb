@@ -73,7 +73,7 @@ Public Class ProtocoleTests
             Assert.Equal("", l_Client.Demande("0303001"))
             Assert.Equal(l_Avant + 1, Nb_Clients(l_Client))
             l_Client.Poste &= "B"
-            Assert.StartsWith("ERROR_1021", l_Client.Demande("0303001"))
+            Assert.Contains(";ERROR_1021", l_Client.Demande("0303001"))
         End Using
     End Sub
 
@@ -161,6 +161,8 @@ Public Class ProtocoleTests
         Dim l_Data = Lire_Layout("ETUDE.MFG.xml")
         Assert.Equal("MFG", l_Data("design_type"))
         Assert.Equal("DEV00002", l_Data("standard.devis"))
+        ' (800 x 1200 - 480000) / (800 x 1200)
+        Assert.Equal(CStr(0.5), l_Data("taux_dechet_article"))
         Dim l_Reference = Lire_Layout("ETUDE.MFG.xml", "design_data", "1")
         Assert.Equal("REF1.ARD", l_Reference("design_ard_file_name"))
         Assert.Equal(Path.Combine(_Service.Config, "designs", "refs"), l_Reference("design_ard_path"))
@@ -175,16 +177,20 @@ Public Class ProtocoleTests
     Public Sub ErrorAnswers_OfTheEnvelopeAndOfRequest020()
         Using l_Client = Client()
             Assert.StartsWith("ERROR_616", l_Client.Envoyer_Brut("030abc03"))
+            Assert.StartsWith("ERROR_616", l_Client.Envoyer_Brut("030abc0300"))
             Assert.StartsWith("ERROR_601", l_Client.Envoyer_Brut("040abc03000"))
             Assert.StartsWith("ERROR_602", l_Client.Envoyer_Brut("030abc04000"))
             Assert.StartsWith("ERROR_603", l_Client.Envoyer_Brut("030abc03999"))
             Assert.StartsWith("ERROR_617", l_Client.Envoyer_Brut("03abcd" & "pas du base64!"))
-            Assert.StartsWith("ERROR_1005", l_Client.Demande("0303020" & "01"))
-            Assert.StartsWith("ERROR_1001", l_Client.Demande("0303020" & "010" & "009" & "BOITE"))
+            Assert.Contains(";ERROR_1005", l_Client.Demande("0303020" & "01"))
+            Assert.Contains(";ERROR_1005", l_Client.Demande("0303020" & "011" & "001" & "DEV00001"))
+            Assert.Contains(";ERROR_1005", l_Client.Demande("0303020" & "011" & "001" & "DEV00001" & "002" & "001" &
+                                                           "00300.50" & "00200.00" & "00100.00" & "03DC"))
+            Assert.Contains(";ERROR_1001", l_Client.Demande("0303020" & "010" & "009" & "BOITE"))
             Dim l_Reponse = l_Client.Demande("0303020" & "010" & "001" & "ABSENT")
             Assert.StartsWith("?", l_Reponse)
             Assert.Contains("ERROR_1006", l_Reponse)
-            Assert.StartsWith("ERROR_1012", l_Client.Demande("0303020" & "000" & "001" & "ABSENT"))
+            Assert.Contains(";ERROR_1012", l_Client.Demande("0303020" & "000" & "001" & "ABSENT"))
         End Using
     End Sub
 

@@ -1,6 +1,5 @@
 using System;
 using Microsoft.VisualBasic;
-using Microsoft.VisualBasic.CompilerServices;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
@@ -249,91 +248,89 @@ namespace CalreVo.Kernel
             System.Text.StringBuilder sb = new System.Text.StringBuilder();
             foreach (char l_char in p_chaine.ToCharArray())
             {
-                // CompareString with false uses binary order, so these tests are plain code ranges
-                // of ASCII letters and digits.
-                if (Operators.CompareString(l_char.ToString(), "a", false) >= 0 & Operators.CompareString(l_char.ToString(), "z", false) <= 0
-                    || Operators.CompareString(l_char.ToString(), "A", false) >= 0 & Operators.CompareString(l_char.ToString(), "Z", false) <= 0
-                    || Operators.CompareString(l_char.ToString(), "0", false) >= 0 & Operators.CompareString(l_char.ToString(), "9", false) <= 0)
+                if (l_char >= 'a' & l_char <= 'z'
+                    || l_char >= 'A' & l_char <= 'Z'
+                    || l_char >= '0' & l_char <= '9')
                 {
                     sb.Append(l_char);
                 }
-                else if (Conversions.ToString(l_char) == "é" | Conversions.ToString(l_char) == "è" | Conversions.ToString(l_char) == "ê" | Conversions.ToString(l_char) == "ë")
+                else if (l_char == 'é' | l_char == 'è' | l_char == 'ê' | l_char == 'ë')
                 {
                     sb.Append("e");
                 }
-                else if (Conversions.ToString(l_char) == "É" | Conversions.ToString(l_char) == "È" | Conversions.ToString(l_char) == "Ê" | Conversions.ToString(l_char) == "Ë")
+                else if (l_char == 'É' | l_char == 'È' | l_char == 'Ê' | l_char == 'Ë')
                 {
                     sb.Append("E");
                 }
-                else if (Conversions.ToString(l_char) == "ä" | Conversions.ToString(l_char) == "á" | Conversions.ToString(l_char) == "à" | Conversions.ToString(l_char) == "â" | Conversions.ToString(l_char) == "ã" | Conversions.ToString(l_char) == "å")
+                else if (l_char == 'ä' | l_char == 'á' | l_char == 'à' | l_char == 'â' | l_char == 'ã' | l_char == 'å')
                 {
                     sb.Append("a");
                 }
-                else if (Conversions.ToString(l_char) == "Ä" | Conversions.ToString(l_char) == "Á" | Conversions.ToString(l_char) == "À" | Conversions.ToString(l_char) == "Â" | Conversions.ToString(l_char) == "Ã" | Conversions.ToString(l_char) == "Å")
+                else if (l_char == 'Ä' | l_char == 'Á' | l_char == 'À' | l_char == 'Â' | l_char == 'Ã' | l_char == 'Å')
                 {
                     sb.Append("A");
                 }
-                else if (Conversions.ToString(l_char) == "ì" | Conversions.ToString(l_char) == "í" | Conversions.ToString(l_char) == "ï" | Conversions.ToString(l_char) == "î")
+                else if (l_char == 'ì' | l_char == 'í' | l_char == 'ï' | l_char == 'î')
                 {
                     sb.Append("i");
                 }
-                else if (Conversions.ToString(l_char) == "Ì" | Conversions.ToString(l_char) == "Í" | Conversions.ToString(l_char) == "Ï" | Conversions.ToString(l_char) == "Î")
+                else if (l_char == 'Ì' | l_char == 'Í' | l_char == 'Ï' | l_char == 'Î')
                 {
                     sb.Append("I");
                 }
-                else if (Conversions.ToString(l_char) == "ò" | Conversions.ToString(l_char) == "ó" | Conversions.ToString(l_char) == "ô" | Conversions.ToString(l_char) == "ö" | Conversions.ToString(l_char) == "õ")
+                else if (l_char == 'ò' | l_char == 'ó' | l_char == 'ô' | l_char == 'ö' | l_char == 'õ')
                 {
                     sb.Append("o");
                 }
-                else if (Conversions.ToString(l_char) == "Ò" | Conversions.ToString(l_char) == "Ó" | Conversions.ToString(l_char) == "Ô" | Conversions.ToString(l_char) == "Ö" | Conversions.ToString(l_char) == "Õ")
+                else if (l_char == 'Ò' | l_char == 'Ó' | l_char == 'Ô' | l_char == 'Ö' | l_char == 'Õ')
                 {
                     sb.Append("O");
                 }
-                else if (Conversions.ToString(l_char) == "ù" | Conversions.ToString(l_char) == "ú" | Conversions.ToString(l_char) == "ü" | Conversions.ToString(l_char) == "û")
+                else if (l_char == 'ù' | l_char == 'ú' | l_char == 'ü' | l_char == 'û')
                 {
                     sb.Append("u");
                 }
-                else if (Conversions.ToString(l_char) == "Ù" | Conversions.ToString(l_char) == "Ú" | Conversions.ToString(l_char) == "Ü" | Conversions.ToString(l_char) == "Û")
+                else if (l_char == 'Ù' | l_char == 'Ú' | l_char == 'Ü' | l_char == 'Û')
                 {
                     sb.Append("U");
                 }
-                else if (Conversions.ToString(l_char) == "ÿ" | Conversions.ToString(l_char) == "ý")
+                else if (l_char == 'ÿ' | l_char == 'ý')
                 {
                     sb.Append("y");
                 }
-                else if (Conversions.ToString(l_char) == "Ÿ" | Conversions.ToString(l_char) == "Ý")
+                else if (l_char == 'Ÿ' | l_char == 'Ý')
                 {
                     sb.Append("Y");
                 }
-                else if (Conversions.ToString(l_char) == "ç")
+                else if (l_char == 'ç')
                 {
                     sb.Append("c");
                 }
-                else if (Conversions.ToString(l_char) == "Ç")
+                else if (l_char == 'Ç')
                 {
                     sb.Append("C");
                 }
-                else if (Conversions.ToString(l_char) == "ñ")
+                else if (l_char == 'ñ')
                 {
                     sb.Append("n");
                 }
-                else if (Conversions.ToString(l_char) == "Ñ")
+                else if (l_char == 'Ñ')
                 {
                     sb.Append("N");
                 }
-                else if (Conversions.ToString(l_char) == "æ")
+                else if (l_char == 'æ')
                 {
                     sb.Append("ae");
                 }
-                else if (Conversions.ToString(l_char) == "œ")
+                else if (l_char == 'œ')
                 {
                     sb.Append("oe");
                 }
-                else if (Conversions.ToString(l_char) == "Æ")
+                else if (l_char == 'Æ')
                 {
                     sb.Append("AE");
                 }
-                else if (Conversions.ToString(l_char) == "Œ")
+                else if (l_char == 'Œ')
                 {
                     sb.Append("OE");
                 }
@@ -396,7 +393,7 @@ namespace CalreVo.Kernel
                 char ch = c[i];
                 if (char.IsLetterOrDigit(ch))
                 {
-                    l_Code += Conversions.ToString(ch);
+                    l_Code += ch;
                 }
                 else if (char.IsWhiteSpace(ch))
                 {
@@ -408,7 +405,7 @@ namespace CalreVo.Kernel
                     // index is that of the input, so a separator followed only by dropped
                     // characters stays: "A-!" gives "A-". Accented letters pass
                     // char.IsLetterOrDigit and are kept; any other character is dropped.
-                    l_Code += Conversions.ToString(ch);
+                    l_Code += ch;
                 }
             }
 

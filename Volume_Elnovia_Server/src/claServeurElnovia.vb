@@ -619,7 +619,7 @@ Public Class claServeurElnovia
         p_Message_Console = _oBag.f_ASCII_To_ANSI(p_Message_Console)
         SyncLock _File_Messages.SyncRoot
             '' gérer la file de messages
-            If _File_Messages.Count >= 100 Then _File_Messages.Dequeue() '' supprimer le premier element si la file a 100 elements 
+            If _File_Messages.Count >= claGlobalInfo.MAX_MESSAGES Then _File_Messages.Dequeue() '' supprimer le premier element si la file a 100 elements 
             '' ajout à la console de l'information
             _File_Messages.Enqueue(p_Niveau_Message & ldt_heure_traitement.ToShortDateString & " " & ldt_heure_traitement.ToShortTimeString & ">" & p_Message_Console)
         End SyncLock

@@ -296,7 +296,7 @@ Public Class claCadX
             End Try
 
             f_Console_Ecrire_Trace("Fin   CadX.OpenDesign")
-            If v_Num_Etat <> 0 Then
+            If v_Num_Etat <> SUCCESS Then
                 v_Msg = _oBag.Local.GetText(Asy.IdRes, "_#0000", "Ouverture du standard Elnovia %1 : %2", _EtudeElnovia.Name, _oCadx.GetErrorMsg)
                 p_dialogue.Reponse_Serveur = String.Concat("ERROR_1002 (", _oBag.f_ASCII_To_ANSI(v_Msg), ")")
                 p_dialogue.Message_Console = "[1002] " & v_Msg
@@ -318,7 +318,7 @@ Public Class claCadX
                 ' An unknown grade leaves the design's board unchanged and appends a note to BDD$.
                 ' That text is later written as lib_qualite_carton_elnovia, so the client sees
                 ' which grade was missing.
-                If v_Num_Etat <> 0 Then
+                If v_Num_Etat <> SUCCESS Then
                     v_Msg_Client = Etude_Lire_donnee("A", "BDD$")
                     v_Msg_Client = v_Msg_Client & " (" & _oBag.Local.GetText(Asy.IdRes, "_#0000", "%1 non trouvé", _EtudeElnovia.Qualite) & ")"
                     _oCadx.SetTextVariable("BDD$", v_Msg_Client)
@@ -423,7 +423,7 @@ Public Class claCadX
             End Try
 
             f_Console_Ecrire_Trace("Fin   CadX.OpenDesign")
-            If v_Num_Etat <> 0 Then
+            If v_Num_Etat <> SUCCESS Then
                 v_Msg = _oBag.Local.GetText(Asy.IdRes, "_#0000", "Ouverture de l'étude Elnovia %1 : %2", _EtudeElnovia.Name, _oCadx.GetErrorMsg)
                 p_Dialogue.Reponse_Serveur = String.Concat("ERROR_1009 (", _oBag.f_ASCII_To_ANSI(v_Msg), ")")
                 p_Dialogue.Message_Console = "[1009] " & v_Msg
@@ -683,7 +683,7 @@ Public Class claCadX
 
             ' Selects the nth embedded design, so the codes read next (#W$, #NUPD) describe that
             ' reference and not the study.
-            If _oCadx.SetCodeForEmbDesign(v_Num_Reference, True) <> 0 Then
+            If _oCadx.SetCodeForEmbDesign(v_Num_Reference, True) <> SUCCESS Then
                 v_Message = _oBag.Local.GetText(Asy.IdRes, "_#0000", "Positionnement sur la référence %1 de l'étude Elnovia : %2", v_Num_Reference, _oCadx.GetErrorMsg)
                 p_Dialogue.Reponse_Serveur = String.Concat("ERROR_1003 (", _oBag.f_ASCII_To_ANSI(v_Message), ")")
                 p_Dialogue.Message_Console = "[1003] " & v_Message
@@ -755,7 +755,7 @@ Public Class claCadX
             v_Num_Etat = _oCadx.OpenDesign(v_Design_Full_Name_Path, False)
 
             f_Console_Ecrire_Trace("Fin   CadX.OpenDesign")
-            If v_Num_Etat <> 0 Then
+            If v_Num_Etat <> SUCCESS Then
                 v_Message = _oBag.Local.GetText(Asy.IdRes, "_#0000", "Ouverture de la référence %1 de l'étude Elnovia : %2", v_Num_Reference, _oCadx.GetErrorMsg)
                 p_Dialogue.Reponse_Serveur = String.Concat("ERROR_1017 (", _oBag.f_ASCII_To_ANSI(v_Message), ")")
                 p_Dialogue.Message_Console = "[1017] " & v_Message
@@ -777,7 +777,7 @@ Public Class claCadX
             ' this method returns.
             f_Console_Ecrire_Trace("Début CadX.OpenDesign 4 : " & _EtudeElnovia.FileNamePath)
             'Réouverture de l'étude, sinon ref suivantes écrasées
-            If _oCadx.OpenDesign(_EtudeElnovia.FileNamePath, False) <> 0 Then
+            If _oCadx.OpenDesign(_EtudeElnovia.FileNamePath, False) <> SUCCESS Then
                 v_Message = _oBag.Local.GetText(Asy.IdRes, "_#0000", "Ré-Ouverture de l'étude Elnovia : %1", _oCadx.GetErrorMsg)
                 p_Dialogue.Reponse_Serveur = String.Concat("ERROR_1018 (", _oBag.f_ASCII_To_ANSI(v_Message), ")")
                 p_Dialogue.Message_Console = "[1018] " & v_Message
@@ -956,7 +956,7 @@ Public Class claCadX
 
         Select Case p_Type_Donnee
             Case "N"
-                If _oCadx.GetNumericCode(p_Code_Donnee, v_valeur_num) = 0 Then
+                If _oCadx.GetNumericCode(p_Code_Donnee, v_valeur_num) = SUCCESS Then
                     ' The number has three decimals, at least one integer digit and no grouping.
                     ' The comma is then replaced, so the result is the same in every culture. For
                     ' example, 12.5 gives "12.500" and 0 gives "0.000".
@@ -968,7 +968,7 @@ Public Class claCadX
                     f_Console_Ecrire_Journal(v_Msg)
                 End If
             Case Else
-                If _oCadx.GetTextCode(p_Code_Donnee, v_valeur_str) = 0 Then
+                If _oCadx.GetTextCode(p_Code_Donnee, v_valeur_str) = SUCCESS Then
                     v_Result = v_valeur_str
                 Else
                     v_Msg = _oBag.Local.GetText(Asy.IdRes, "_#0000", "Donnée paramètrable texte non trouvée : %1", p_Code_Donnee)

@@ -361,7 +361,7 @@ namespace CalreVo.Kernel
             set
             {
                 // Only the first character is kept. An empty string throws.
-                v_Separator = Conversions.ToString(value[0]);
+                v_Separator = value[0].ToString();
             }
         }
         public short SectionCount

@@ -155,7 +155,7 @@ namespace CalreVo.Kernel
             // lbl_Titre
             // 
             lbl_Titre.BackColor = SystemColors.ActiveCaption;
-            lbl_Titre.Font = new Font("Microsoft Sans Serif", 8.25f, FontStyle.Regular, GraphicsUnit.Point, Conversions.ToByte(0));
+            lbl_Titre.Font = new Font("Microsoft Sans Serif", 8.25f, FontStyle.Regular, GraphicsUnit.Point, 0);
             lbl_Titre.ForeColor = SystemColors.ActiveCaptionText;
             lbl_Titre.Location = new Point(7, 9);
             lbl_Titre.Name = "lbl_Titre";

@@ -1338,6 +1338,8 @@ Public Class claCadX
                         ' Clearing the path makes the next lookup try to load this file again.
                         _Path_Dico_ARD = ""
                     End Try
+                    ' Each cache keeps the last write time of the index it loaded.
+                    _Date_Fichier_Dico = v_Date_Fichier
 
                 Else
 
@@ -1347,13 +1349,8 @@ Public Class claCadX
                     Catch ex As Exception
                         _Path_Dico_MFG = ""
                     End Try
-
-                End If
-                ' Each cache keeps the last write time of the index it loaded.
-                If IO.Path.GetExtension(p_Design_Name).ToUpper = ".ARD" Then
-                    _Date_Fichier_Dico = v_Date_Fichier
-                Else
                     _Date_Fichier_Dico_MFG = v_Date_Fichier
+
                 End If
 
                 ' Purge mémoire pour index. Car déjà chargé dans le dictionnaire

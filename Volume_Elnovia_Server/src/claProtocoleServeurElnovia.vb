@@ -528,7 +528,9 @@ Public Class claProtocoleServeurElnovia
 
         '{L'utilisateur demande l'ouverture avec cotations}
         If _pjElnoviaCAD.Cotations Then
-            If p_dialogue.Demande_Client.Length < 6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 Then
+            ' The quality field's size is read once the fixed fields are all there; else it stays 0.
+            If p_dialogue.Demande_Client.Length >= 6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 Then _ctSize = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8, 2))
+            If p_dialogue.Demande_Client.Length < 6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 + _ctSize Then
                 _msg = _oLocal.GetText(Asy.IdRes, "_#0000", "Ouverture d'une étude Elnovia impossible : Demande incomplète (%1)", p_dialogue.Demande_Client)
                 p_dialogue.Reponse_Serveur = "ERROR_1005 (" & _oBag.f_ASCII_To_ANSI(_msg) & ")"
                 p_dialogue.Message_Console = "[1005] " & _msg
@@ -540,13 +542,6 @@ Public Class claProtocoleServeurElnovia
             _pjElnoviaCAD.Longueur = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3, 8))
             _pjElnoviaCAD.Largeur = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8, 8))
             _pjElnoviaCAD.Hauteur = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8, 8))
-            _ctSize = Val(p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8, 2))
-            If p_dialogue.Demande_Client.Length < 6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 + _ctSize Then
-                _msg = _oLocal.GetText(Asy.IdRes, "_#0000", "Ouverture d'une étude Elnovia impossible : Demande incomplète (%1)", p_dialogue.Demande_Client)
-                p_dialogue.Reponse_Serveur = "ERROR_1005 (" & _oBag.f_ASCII_To_ANSI(_msg) & ")"
-                p_dialogue.Message_Console = "[1005] " & _msg
-                Exit Sub
-            End If
 
             _pjElnoviaCAD.Qualite = p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8 + 2, _ctSize)
             _pjElnoviaCAD.Name = p_dialogue.Demande_Client.Substring(6 + 8 + 3 + 3 + 8 + 8 + 8 + 2 + _ctSize)

@@ -34,6 +34,7 @@ namespace CalreVo.Kernel
 		private const int ctSendBufferSize = 1024;
 		private const int ctSendTimeout = 0;
 		private const int ctReceiveBufferSize = 1024;
+		private const int ctAttente_Suite_Reponse = 50000; //microsecondes
 
 		public ClaTcpClient()
 			: base()
@@ -357,8 +358,9 @@ namespace CalreVo.Kernel
 							lb_Message_Lu = true;
 							oMemStream.Write(l_ByteServeur, 0, li_Longueur_Message);
 						}
-						// s'il reste de la donnée dans l'objet on continue la boucle
-					} while (_NetworkStream.DataAvailable );
+						// la réponse n'a pas de longueur : elle se termine quand rien n'arrive
+						// pendant ctAttente_Suite_Reponse, ou quand le serveur ferme
+					} while (li_Longueur_Message > 0 && (_NetworkStream.DataAvailable || _TcpClient.Client.Poll(ctAttente_Suite_Reponse, SelectMode.SelectRead)));
 					p_Reponse_Serveur = coder.GetString(oMemStream.ToArray());
 					oMemStream.Dispose();
 					// Sortie du For

@@ -38,6 +38,7 @@ namespace CalreVo.Kernel {
         private int _ReceiveTimeout = ctReceiveTimeout;
         private const int ctReceiveTimeout = 0;
         private const int ctNb_boucle_essai = 10;
+        private const int ctAttente_Suite_Demande = 50000; //microsecondes
         private string _Message_Erreur = "";
 
         private ClaLocalisation _Local = new ClaLocalisation("calrevo.kernel.renbetec");
@@ -296,7 +297,9 @@ namespace CalreVo.Kernel {
                             f_Donnees_Lues = true;
                             f_MemoryStream.Write(f_Buffer, 0, f_Nb_Octets_Lus);
                         }
-                    } while (_NetworkStream.DataAvailable);
+                        // The request has no length of its own: it ends when no more bytes
+                        // come within ctAttente_Suite_Demande, or when the client closes.
+                    } while (f_Nb_Octets_Lus > 0 && (_NetworkStream.DataAvailable || _TcpClient.Client.Poll(ctAttente_Suite_Demande, SelectMode.SelectRead)));
 
                     //Contenu message
                     p_Demande_Client = l_Encoding.GetString(f_MemoryStream.ToArray());

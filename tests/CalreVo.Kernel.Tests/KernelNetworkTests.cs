@@ -3,6 +3,8 @@ using System.Collections.Generic;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
+using System.Text;
+using System.Threading;
 using System.Threading.Tasks;
 using CalreVo.Kernel;
 using Stubs.UpdateServer;
@@ -21,6 +23,14 @@ namespace CalreVo.Kernel.Tests
             int l_Port = ((IPEndPoint)l_Ecoute.LocalEndpoint).Port;
             l_Ecoute.Stop();
             return l_Port;
+        }
+
+        private static void EnDeuxFois(TcpClient p_Client, string p_Texte)
+        {
+            byte[] l_Octets = Encoding.GetEncoding("Windows-1252").GetBytes(p_Texte);
+            p_Client.GetStream().Write(l_Octets, 0, 4);
+            Thread.Sleep(20);
+            p_Client.GetStream().Write(l_Octets, 4, l_Octets.Length - 4);
         }
 
         [Fact]
@@ -53,6 +63,38 @@ namespace CalreVo.Kernel.Tests
             finally
             {
                 oServeur.Stop_listener();
+            }
+
+            // A request, then an answer, that come in two pieces a moment apart are read whole.
+            oServeur.Start_listener();
+            var l_Ecoute = new TcpListener(IPAddress.Loopback, 0);
+            l_Ecoute.Start();
+            try
+            {
+                Task<string> l_Lecture = Task.Run(() =>
+                {
+                    oServeur.Attente_Demande_Client();
+                    string l_Demande = "";
+                    oServeur.Lire_Demande_Client(ref l_Demande);
+                    return l_Demande;
+                });
+                using (var l_Brut = new TcpClient("127.0.0.1", l_Port))
+                    EnDeuxFois(l_Brut, "demande en deux");
+                Assert.Equal("demande en deux", l_Lecture.Result);
+
+                Task l_Envoi = Task.Run(() => { using (var l_Brut = l_Ecoute.AcceptTcpClient()) EnDeuxFois(l_Brut, "réponse en deux"); });
+                var oClient = new ClaTcpClient { Nom_serveur = "127.0.0.1", Numero_Port = ((IPEndPoint)l_Ecoute.LocalEndpoint).Port.ToString(), ReceiveTimeout = 5 };
+                Assert.True(oClient.Connexion_Serveur(), oClient.Message_Erreur);
+                string l_Reponse = "";
+                Assert.True(oClient.Lire_Reponse_Serveur(ref l_Reponse), oClient.Message_Erreur);
+                Assert.Equal("réponse en deux", l_Reponse);
+                Assert.True(l_Envoi.Wait(5000));
+                oClient.Deconnexion_Serveur();
+            }
+            finally
+            {
+                oServeur.Stop_listener();
+                l_Ecoute.Stop();
             }
 
             // No server: the connection fails with the reason.
